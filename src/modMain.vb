@@ -867,5 +867,7 @@ Partial Module modMain
 
     '****************************************************************
     'Document images
+    Public Sub ConvertImages(conText As OdbcConnection, conDest As SqlConnection)
+    End Sub
 
 End Module
