@@ -37,7 +37,7 @@ Public Module GlobalMethods
     Dim sSvr As String = frmMain.txtSrcServer.Text
     Dim sDb As String = frmMain.txtDestDatabase.Text
     Dim sSharedConStr As String = String.Empty
-    Dim _sharedConnection As New OleDb.OleDbConnection
+    Dim _sharedConnection As OleDb.OleDbConnection
 
     ''' <summary>
     ''' Every call returns the same connection object, shared by all callers. The SQL_CONSTR
@@ -46,6 +46,8 @@ Public Module GlobalMethods
     ''' </summary>
     Public ReadOnly Property SharedConnection As OleDb.OleDbConnection
         Get
+            ' Made on first use: where OLE DB is missing, only the callers of this property fail.
+            If _sharedConnection Is Nothing Then _sharedConnection = New OleDb.OleDbConnection
             If Not String.IsNullOrEmpty(sSvr) AndAlso Not String.IsNullOrEmpty(sDb) Then
                 sSharedConStr = Replace(Replace(SQL_CONSTR, "[database]", sDb), "[server]", sSvr)
                 _sharedConnection.ConnectionString = sSharedConStr

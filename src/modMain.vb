@@ -867,7 +867,78 @@ Partial Module modMain
 
     '****************************************************************
     'Document images
+
+    ''' <summary>
+    ''' Places the pages listed in the image index (the Data File Name) under the Image Location and
+    ''' stores an Images row for each, for documents converted before.
+    ''' </summary>
     Public Sub ConvertImages(conText As OdbcConnection, conDest As SqlConnection)
+        Dim cmdSource As New OdbcCommand
+        Dim adp As New OdbcDataAdapter
+        Dim dt As New DataTable
+        Dim drImages As OdbcDataReader
+        Dim currentRowCount As Integer
+        Dim imageFields() As String = {
+            sImagelocation1Field, sImagelocation2Field, sImagelocation3Field, sImagelocation4Field, _
+            sImagelocation5Field, sImagelocation6Field, sImagelocation7Field, sImagelocation8Field, _
+            sImagelocation9Field, sImagelocation10Field, sImagelocation11Field, sImagelocation12Field, _
+            sImagelocation13Field, sImagelocation14Field, sImagelocation15Field, sImagelocation16Field, _
+            sImagelocation17Field, sImagelocation18Field, sImagelocation19Field, sImagelocation20Field, _
+            sImagelocation21Field, sImagelocation22Field, sImagelocation23Field, sImagelocation24Field, _
+            sImagelocation25Field, sImagelocation26Field, sImagelocation27Field, sImagelocation28Field, _
+            sImagelocation29Field, sImagelocation30Field, sImagelocation31Field, sImagelocation32Field, _
+            sImagelocation33Field, sImagelocation34Field, sImagelocation35Field, sImagelocation36Field, _
+            sImagelocation37Field, sImagelocation38Field, sImagelocation39Field, sImagelocation40Field, _
+            sImagelocation41Field, sImagelocation42Field}
+
+        cmdSource.Connection = conText
+        mWarning = False
+
+        Dim sDeptName As String = frmMain.cboDepartments.Text
+        Dim sImageRoot As String = frmMain.txtSrcImages.Text
+
+        cmdSource.CommandText = "SELECT * FROM [" & frmMain.txtDataFile.Text & "]"
+        adp.SelectCommand = cmdSource
+        adp.Fill(dt)
+
+        drImages = cmdSource.ExecuteReader
+        currentRowCount = 0
+        Do While drImages.Read()
+            Dim docNum As String = GetDataField(drImages, sImageDocumentNumField)
+            Dim docID As Integer = GetDocID(conDest, docNum)
+
+            If docID > 0 Then
+                UpdateStatus("Converting images for doc " & docNum, currentRowCount, dt.Rows.Count, False)
+                Dim recordDate As Date? = GetRecordDate(conDest, docID)
+                For page = 1 To imageFields.Length
+                    If dt.Columns.Contains(imageFields(page - 1)) Then
+                        Dim sImage As String = GetDataField(drImages, imageFields(page - 1))
+                        If Not String.IsNullOrEmpty(sImage) Then
+                            If Not Path.IsPathRooted(sImage) Then
+                                sImage = sImageRoot & "\" & sImage
+                            End If
+                            ' The index may name a file that was filed in another folder.
+                            If frmMain.chkSearch.Checked AndAlso Not File.Exists(sImage) Then
+                                Dim found = Directory.GetFiles(sImageRoot, sImage.Substring(sImage.LastIndexOfAny({"\"c, "/"c}) + 1), SearchOption.AllDirectories)
+                                If found.Length > 0 Then sImage = found(0)
+                            End If
+                            Dim validator As New ImageTextValidator
+                            validator.setAndMoveImage(docID, docNum, page, sImageRoot, sDeptName, recordDate, sImage)
+                            InsertImage(docNum, conDest, validator.Validate)
+                        End If
+                    End If
+                Next
+            Else
+                Dim sError As String = "No document found for " & docNum
+                frmMain.WriteLogEntry(sError)
+                ConversionLogWriter.LogError(docID, docNum, ConversionSections.Images, sError, Nothing, "Parent record not found")
+            End If
+            Application.DoEvents()
+            currentRowCount += 1
+        Loop
+
+        drImages.Close()
+        cmdSource.Dispose()
     End Sub
 
 End Module
