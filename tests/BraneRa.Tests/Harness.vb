@@ -123,13 +123,21 @@ Module Harness
     ''' closing it, as "caption|text"; Nothing when none is shown.
     ''' </summary>
     Function MessageOf(action As Action) As String
+        Return WhileShown(action, "MessageBoxForm", Function(box) box.Text & "|" & CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box)))
+    End Function
+
+    ''' <summary>
+    ''' Runs action on the UI thread; a timer ticking in the modal loop reads the form of the type
+    ''' named that action shows and closes it. Returns what was read.
+    ''' </summary>
+    Function WhileShown(action As Action, typeName As String, read As Func(Of Form, String)) As String
         Dim seen As String = Nothing
         OnUi(Sub()
                  Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
                  AddHandler timer.Tick, Sub()
-                                            For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                                                seen = box.Text & "|" & CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box))
-                                                box.Close()
+                                            For Each shown In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = typeName).ToList()
+                                                seen = read(shown)
+                                                shown.Close()
                                             Next
                                         End Sub
                  timer.Start()
@@ -141,4 +149,8 @@ Module Harness
              End Sub)
         Return seen
     End Function
+
+    Sub Execute(database As String, sql As String, ParamArray values() As Object)
+        Query(database, sql, values)
+    End Sub
 End Module
