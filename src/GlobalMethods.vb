@@ -994,8 +994,8 @@ Public Module GlobalMethods
         cmd.CommandText = sSql
         sDocRecord = cmd.ExecuteScalar()
 
-        sDocRecord = DateValue(sDocRecord).ToShortDateString & " " & TimeValue(sDocRecord).ToLongTimeString
         If Not String.IsNullOrEmpty(sDocRecord) Then
+            sDocRecord = DateValue(sDocRecord).ToShortDateString & " " & TimeValue(sDocRecord).ToLongTimeString
             WriteReportEntry("First Recorded document date and time: " & sDocRecord)
         End If
 
@@ -1005,8 +1005,8 @@ Public Module GlobalMethods
         sSql = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime DESC"
         cmd.CommandText = sSql
         sDocRecordLast = cmd.ExecuteScalar()
-        sDocRecordLast = DateValue(sDocRecordLast).ToShortDateString & " " & TimeValue(sDocRecordLast).ToLongTimeString
         If Not String.IsNullOrEmpty(sDocRecordLast) Then
+            sDocRecordLast = DateValue(sDocRecordLast).ToShortDateString & " " & TimeValue(sDocRecordLast).ToLongTimeString
             WriteReportEntry("Last Recorded document date and time:  " & sDocRecordLast & vbCrLf)
         End If
 

@@ -629,6 +629,22 @@ Public Class frmMain
         End If
     End Sub
 
+    Private Sub CheckSharedConnectionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckSharedConnectionToolStripMenuItem.Click
+        Dim error2 As Boolean
+
+        Try
+            SharedConnection.Open()
+            SharedConnection.Close()
+        Catch ex As Exception
+            error2 = True
+        End Try
+        If (error2) Then
+            MessageBox.Show("Could not connect to database", "Database or server not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Else
+            MessageBox.Show("Successfully connected to database", "Connection successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+    End Sub
+
     Private Sub SaveServerSettingsToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles SaveServerSettingsToolStripMenuItem1.Click
         SaveSettings()
     End Sub

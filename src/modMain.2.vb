@@ -134,7 +134,7 @@ Partial Module modMain
         Else
             Dim sError As String = "No document found for " & docNum
             frmMain.WriteLogEntry(sError)
-            ConversionLogWriter.LogError(docID, docNum, ConversionSections.Parties, sError, Nothing, "Parent record not found")
+            ConversionLogWriter.LogError(docID, docNum, ConversionSections.Legals, sError, Nothing, "Parent record not found")
         End If
     End Sub
 #End Region
@@ -221,7 +221,7 @@ Partial Module modMain
                 InsertRelatedDoc(docNum, conDest, newDataRecord)
             End If
 
-            newBook = getDataField(dr, sRelatedBook1Field)
+            newBook = getDataField(dr, sRelatedBook2Field)
             If Not String.IsNullOrEmpty(newBook) Then
                 relatedDocValidator.setDocID(docID)
                 relatedDocValidator.setRelatedBook(newBook)
@@ -230,7 +230,7 @@ Partial Module modMain
                 InsertRelatedDoc(docNum, conDest, newDataRecord)
             End If
 
-            newBook = getDataField(dr, sRelatedBook1Field)
+            newBook = getDataField(dr, sRelatedBook3Field)
             If Not String.IsNullOrEmpty(newBook) Then
                 relatedDocValidator.setDocID(docID)
                 relatedDocValidator.setRelatedBook(newBook)
@@ -241,7 +241,7 @@ Partial Module modMain
         Else
             Dim sError As String = "No document found for " & docNum
             frmMain.WriteLogEntry(sError)
-            ConversionLogWriter.LogError(docID, docNum, ConversionSections.Parties, sError, Nothing, "Parent record not found")
+            ConversionLogWriter.LogError(docID, docNum, ConversionSections.Related, sError, Nothing, "Parent record not found")
         End If
     End Sub
 #End Region

@@ -577,7 +577,7 @@ Partial Module modMain
         lstDirtyfields.Add(GlobalMethods.getDirtyField(ConvertedDataType.String, DocumentTextCleaner.Field.InstrumentName, sDocTypeName))
 
         'Since we import only one department in one run. Will get the poulated in from Form
-        lstDirtyfields.Add(GlobalMethods.getDirtyField(ConvertedDataType.Numeric, DocumentTextCleaner.Field.DeptID, 2))
+        lstDirtyfields.Add(GlobalMethods.getDirtyField(ConvertedDataType.Numeric, DocumentTextCleaner.Field.DeptID, GetDepartmentID(conDest, frmMain.cboDepartments.Text)))
 
         'Consideration amounts
         strConsideration = GetDataField(dr, consideration)

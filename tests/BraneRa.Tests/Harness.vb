@@ -77,6 +77,8 @@ Module Harness
     ''' The program's main window, shown, with the destination set to a new database.
     ''' </summary>
     Function MainForm(Optional database As String = Nothing) As BraneRa.frmMain
+        ' The default instance is one per thread: the program's modules use the UI thread's.
+        If Thread.CurrentThread IsNot ui Then Throw New InvalidOperationException("Use the form on the UI thread")
         Dim form = Global.BraneRa.My.MyProject.Forms.frmMain
         If Not form.Visible Then form.Show()
         form.txtDestSql.Text = ServerName
