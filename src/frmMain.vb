@@ -506,10 +506,11 @@ Public Class frmMain
         connString = "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;" & _
             "Initial Catalog=[database];Data Source=[server];"
         connString = Replace(Replace(connString, "[database]", data), "[server]", server)
-        conn = New OleDb.OleDbConnection
-        conn.ConnectionString = connString
 
         Try
+            ' Where OLE DB is missing, making the connection already fails.
+            conn = New OleDb.OleDbConnection
+            conn.ConnectionString = connString
             conn.Open()
             conn.Close()
         Catch ex As Exception
@@ -588,10 +589,11 @@ Public Class frmMain
         connString = "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;" & _
             "Initial Catalog=[database];Data Source=[server];"
         connString = Replace(Replace(connString, "[database]", data), "[server]", server)
-        conn = New OleDb.OleDbConnection
-        conn.ConnectionString = connString
 
         Try
+            ' Where OLE DB is missing, making the connection already fails.
+            conn = New OleDb.OleDbConnection
+            conn.ConnectionString = connString
             conn.Open()
             conn.Close()
         Catch ex As Exception

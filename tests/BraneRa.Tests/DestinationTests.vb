@@ -31,10 +31,11 @@ Public Class DestinationTests
     End Sub
 
     <Fact>
-    Sub CheckSharedConnectionAnswersWithoutOleDb()
+    Sub OleDbChecksAnswerThatTheyCannotConnect()
         OnUi(Sub()
              Dim form = MainForm()
              Assert.Equal(NotConnected, MessageOf(Sub() form.CheckSharedConnectionToolStripMenuItem.PerformClick()))
+             Assert.Equal(NotConnected, MessageOf(Sub() form.CheckSourceToolStripMenuItem1.PerformClick()))
              End Sub)
     End Sub
 

@@ -38,8 +38,16 @@ Module Harness
             If line Is Nothing Then Throw New InvalidOperationException("The SQL Server stand-in did not start: " & server.StandardError.ReadToEnd())
             If line.Contains("listening") Then Exit Do
         Loop
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
+        ' The runner unloads the tests' application domain, or ends the process.
+        AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf StopServer
+        AddHandler AppDomain.CurrentDomain.ProcessExit, AddressOf StopServer
         ServerName = "localhost," & port
+    End Sub
+
+    Private Sub StopServer(sender As Object, e As EventArgs)
+        If Not server.HasExited Then server.Kill()
+        server.WaitForExit()
+        Directory.Delete(dataFolder, True)
     End Sub
 
     Function FreePort() As Integer
