@@ -71,7 +71,7 @@ Public Class ConvertTests
              Execute(db, "INSERT INTO Instruments (Name, Code) VALUES ('DEED', 'D')")
              RunConvert(form, Source("INS_2_NO=A1|INS_FIDATE=01/05/2024|INS_FITIME=09:30:00|INS_AB_CD=D|INS_RECCASH=10|INS_RECCHRG=5|INS_AC_BOOK=12|INS_AD_PAGE=34",
                                      "INS_2_NO=A2|INS_VOID=1|INS_AB_CD=Z"), form.chkDocs)
-             Assert.Equal({"A1/01/05/2024 09:30:00/1", "A2V/01/01/1900 00:00:00/0"}, Rows(db, "SELECT DocNumber, RecordDateTime, ReceiptID FROM Documents ORDER BY DocID"))
+             Assert.Equal({"A1/" & New Date(2024, 1, 5, 9, 30, 0).ToString() & "/1", "A2V/" & New Date(1900, 1, 1).ToString() & "/0"}, Rows(db, "SELECT DocNumber, RecordDateTime, ReceiptID FROM Documents ORDER BY DocID"))
              Assert.Equal({"CO000001/15.0000"}, Rows(db, "SELECT ReceiptNumber, Amount FROM Receipts"))
              Assert.Equal({"1/1/1/15.0000"}, Rows(db, "SELECT ReceiptID, DocID, InstrumentID, ChargeTotal FROM ReceiptItems"))
              Assert.Equal({"1/1/-15.0000/Charge", "0/1/15.0000/Cash"}, Rows(db, "SELECT AccountID, ReceiptItemID, Amount, PaymentType FROM Transactions ORDER BY TransactionID"))
