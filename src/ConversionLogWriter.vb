@@ -30,9 +30,8 @@ Public Class ConversionLogWriter
 							Exception As String)
 		LogError(DocID,
 				 DocNum,
-				 CType(Comment, GlobalMethods.ConversionSections),
+				 Comment,
 				 Exception,
-				 String.Empty,
 				 String.Empty,
 				 String.Empty,
 				 Type)
@@ -51,8 +50,7 @@ Public Class ConversionLogWriter
 							Type As String)
 		LogError(DocID,
 				 DocNum,
-				 CType(Comment, GlobalMethods.ConversionSections),
-				 String.Empty,
+				 Comment,
 				 String.Empty,
 				 String.Empty,
 				 String.Empty,
@@ -76,8 +74,7 @@ Public Class ConversionLogWriter
 							Type As String)
 		LogError(DocID,
 				 DocNum,
-				 CType(Comment, GlobalMethods.ConversionSections),
-				 String.Empty,
+				 Comment,
 				 String.Empty,
 				 OriginalValue,
 				 NewValue,

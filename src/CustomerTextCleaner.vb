@@ -20,7 +20,7 @@ Public Class CustomerTextCleaner
 
             ' Names not listed below are ignored, so the customer keeps whatever values it started
             ' with.
-            Select Case dirtyField.FieldName
+            Select Case dirtyField.FieldName.ToString()
 
                 Case "CustomerName"
                     CleanName = dirtyField.SingleValue

@@ -173,7 +173,7 @@ Public Class DocumentTextCleaner
                     CleanDoc.CustID = CleanCustomer
 
                 Case Field.CreateDateTime
-                    CleanCreateDate = dirtyField.SingleValue.ToString()
+                    CleanCreateDate = dirtyField.SingleValue
                     ' A value passes only if IsDate accepts it under the current culture and its
                     ' year is after 1800. For example, "3/4/1750" fails the year test and gets
                     ' 1/1/1900. AndAlso stops Year from running on text that is not a date.
@@ -185,7 +185,7 @@ Public Class DocumentTextCleaner
                     End If
 
                 Case Field.LastModDateTime
-                    CleanLastModDate = dirtyField.SingleValue.ToString()
+                    CleanLastModDate = dirtyField.SingleValue
                     If IsDate(CleanLastModDate) AndAlso Year(CleanLastModDate) > 1800 Then
                         CleanDoc.LastModDateTime = dirtyField.SingleValue
                     Else
@@ -196,7 +196,7 @@ Public Class DocumentTextCleaner
                     End If
 
                 Case Field.ReturnDate
-                    CleanReturnDate = dirtyField.SingleValue.ToString()
+                    CleanReturnDate = dirtyField.SingleValue
                     ' A blank or whitespace return date becomes Nothing without a log entry. Only
                     ' non-blank text that fails the check gets the 1900 default.
                     If String.IsNullOrWhiteSpace(CleanReturnDate) Then
@@ -211,7 +211,7 @@ Public Class DocumentTextCleaner
                     End If
 
                 Case Field.ValidatedDate
-                    CleanValidationDate = dirtyField.SingleValue.ToString()
+                    CleanValidationDate = dirtyField.SingleValue
                     If IsDate(CleanValidationDate) AndAlso Year(CleanValidationDate) > 1800 Then
                         CleanDoc.ValidatedDate = dirtyField.SingleValue
                     Else
@@ -226,9 +226,8 @@ Public Class DocumentTextCleaner
                     CleanDoc.DeptID = CleanDepartment
 
                 Case Field.DocDate
-                    ' DocDate is the only date that checks for Nothing. A Nothing value leaves
-                    ' DocDate untouched and writes no log; text that fails the check is logged and
-                    ' cleared.
+                    ' A Nothing value leaves DocDate untouched and writes no log; text that fails
+                    ' the check is logged and cleared.
                     If Not dirtyField.SingleValue Is Nothing Then
                         CleanDocDate = dirtyField.SingleValue.ToString()
                         If IsDate(CleanDocDate) AndAlso Year(CleanDocDate) > 1800 Then
@@ -271,7 +270,7 @@ Public Class DocumentTextCleaner
                     CleanDoc.Paid = CleanPaid
 
                 Case Field.RecordDateTime
-                    CleanRecordDateTime = dirtyField.SingleValue.ToString()
+                    CleanRecordDateTime = dirtyField.SingleValue
                     If IsDate(CleanRecordDateTime) AndAlso Year(CleanRecordDateTime) > 1800 Then
                         CleanDoc.RecordDateTime = dirtyField.SingleValue
                     Else
@@ -295,7 +294,7 @@ Public Class DocumentTextCleaner
                     CleanReturnTo = dirtyField.SingleValue
                     ' Over 50 characters, the value is cut and the change is stored as a
                     ' ConversionLog row instead of a frmMain log line.
-                    If CleanReturnTo.Length > 50 Then
+                    If Len(CleanReturnTo) > 50 Then
                         Dim cleanedName = CleanReturnTo.Substring(0, 50)
 
                         Dim conversionLog = New ConversionStorage.Domain.ConversionLog() With
@@ -320,7 +319,7 @@ Public Class DocumentTextCleaner
 
                 Case Field.ReturnAdd1
                     CleanReturnAdd1 = dirtyField.SingleValue
-                    If CleanReturnAdd1.Length > 50 Then
+                    If Len(CleanReturnAdd1) > 50 Then
                         Dim cleanedName = CleanReturnAdd1.Substring(0, 50)
 
                         Dim conversionLog = New ConversionStorage.Domain.ConversionLog() With
@@ -343,7 +342,7 @@ Public Class DocumentTextCleaner
 
                 Case Field.ReturnAdd2
                     CleanReturnAdd2 = dirtyField.SingleValue
-                    If CleanReturnAdd2.Length > 50 Then
+                    If Len(CleanReturnAdd2) > 50 Then
                         Dim cleanedName = CleanReturnAdd2.Substring(0, 50)
 
                         Dim conversionLog = New ConversionStorage.Domain.ConversionLog() With
@@ -366,7 +365,7 @@ Public Class DocumentTextCleaner
 
                 Case Field.ReturnCity
                     CleanReturnCity = dirtyField.SingleValue
-                    If CleanReturnCity.Length > 50 Then
+                    If Len(CleanReturnCity) > 50 Then
                         Dim cleanedName = CleanReturnCity.Substring(0, 50)
 
                         Dim conversionLog = New ConversionStorage.Domain.ConversionLog() With
@@ -395,7 +394,7 @@ Public Class DocumentTextCleaner
                 Case Field.ReturnZip
                     CleanReturnZip = dirtyField.SingleValue
                     ' Zip allows 10 characters, the same limit as the customer Zip.
-                    If CleanReturnZip.Length > 10 Then
+                    If Len(CleanReturnZip) > 10 Then
                         Dim cleanedName = CleanReturnZip.Substring(0, 10)
 
                         Dim conversionLog = New ConversionStorage.Domain.ConversionLog() With

@@ -409,9 +409,9 @@ Public Module GlobalMethods
 
         Dim dateObject = cmd.ExecuteScalar()
         Dim dbDate As Date? = Nothing
-        ' No matching row gives Nothing, and the result stays empty.
-        If dateObject Is Nothing Then
-            dbDate = dateObject
+        ' No matching row gives Nothing and a NULL date gives DBNull; the result then stays empty.
+        If dateObject Is Nothing OrElse IsDBNull(dateObject) Then
+            dbDate = Nothing
         Else
             dbDate = DirectCast(dateObject, Date?)
         End If
@@ -788,59 +788,61 @@ Public Module GlobalMethods
         mReportFile = New FileStream(sPath & "\MarriageLicenseBalancingReport.txt", FileMode.Create)
         mReportWriter = New StreamWriter(mReportFile)
 
-        WriteReportEntry("------------------- MARRIAGE LICENSE COUNTS FOR EXAMPLE REGION ------------------")
+        Try
+            WriteReportEntry("------------------- MARRIAGE LICENSE COUNTS FOR EXAMPLE REGION ------------------")
 
-        ' The two LEFT JOINs pair every type 1 party with every type 2 party of a license. HAVING
-        ' keeps only the group where both types are present, so licenses missing either party are
-        ' left out. A license with two parties of one type adds two rows to every column.
-        Dim sMarriageLicBalanceSQL As String = "SELECT COUNT(MarriageLicenses.LicenseID) AS Licenses, COUNT(MarriageParties.PartyID) AS Party1, COUNT(MarriageParties_1.PartyID) AS Party2 " & _
-                                             "FROM MarriageLicenses LEFT JOIN MarriageParties AS MarriageParties_1 ON MarriageLicenses.LicenseID = MarriageParties_1.LicenseID " & _
-                                             "LEFT JOIN MarriageParties ON MarriageLicenses.LicenseID = MarriageParties.LicenseID " & _
-                                             "GROUP BY MarriageParties.Type, MarriageParties_1.Type " & _
-                                             "HAVING MarriageParties.Type = 1 AND MarriageParties_1.Type = 2"
+            ' The two LEFT JOINs pair every type 1 party with every type 2 party of a license. HAVING
+            ' keeps only the group where both types are present, so licenses missing either party are
+            ' left out. A license with two parties of one type adds two rows to every column.
+            Dim sMarriageLicBalanceSQL As String = "SELECT COUNT(MarriageLicenses.LicenseID) AS Licenses, COUNT(MarriageParties.PartyID) AS Party1, COUNT(MarriageParties_1.PartyID) AS Party2 " & _
+                                                 "FROM MarriageLicenses LEFT JOIN MarriageParties AS MarriageParties_1 ON MarriageLicenses.LicenseID = MarriageParties_1.LicenseID " & _
+                                                 "LEFT JOIN MarriageParties ON MarriageLicenses.LicenseID = MarriageParties.LicenseID " & _
+                                                 "GROUP BY MarriageParties.Type, MarriageParties_1.Type " & _
+                                                 "HAVING MarriageParties.Type = 1 AND MarriageParties_1.Type = 2"
 
-        Dim sParty1Count As String
-        Dim sParty2Count As String
-        Dim sLicCount As String
-        Dim MLdt As DataTable
-        Dim MLda As SqlDataAdapter
+            Dim sParty1Count As String
+            Dim sParty2Count As String
+            Dim sLicCount As String
+            Dim MLdt As DataTable
+            Dim MLda As SqlDataAdapter
 
-        MLdt = New DataTable
-        MLda = New SqlDataAdapter
+            MLdt = New DataTable
+            MLda = New SqlDataAdapter
 
-        MLcmd.CommandText = sMarriageLicBalanceSQL
-        MLda.SelectCommand = MLcmd
-        MLda.Fill(MLdt)
+            MLcmd.CommandText = sMarriageLicBalanceSQL
+            MLda.SelectCommand = MLcmd
+            MLda.Fill(MLdt)
 
-        If MLdt.Rows.Count > 0 Then
+            If MLdt.Rows.Count > 0 Then
 
-            WriteReportEntry("Marriage License totals")
-            WriteReportEntry("Licenses         Party 1 Count   Party 2 Count")
-            WriteReportEntry("--------------   --------------- -------------")
+                WriteReportEntry("Marriage License totals")
+                WriteReportEntry("Licenses         Party 1 Count   Party 2 Count")
+                WriteReportEntry("--------------   --------------- -------------")
 
-            For Each MLdr In MLdt.Rows
+                For Each MLdr In MLdt.Rows
 
-                ' Widths 14, 18 and 14 line the numbers up under the header columns. Longer
-                ' numbers push the columns right instead of being cut.
-                sLicCount = Val(MLdr("Licenses") & "").ToString.PadLeft(14, " ")
+                    ' Widths 14, 18 and 14 line the numbers up under the header columns. Longer
+                    ' numbers push the columns right instead of being cut.
+                    sLicCount = Val(MLdr("Licenses") & "").ToString.PadLeft(14, " ")
 
-                sParty1Count = Val(MLdr("Party1") & "").ToString.PadLeft(18, " ")
+                    sParty1Count = Val(MLdr("Party1") & "").ToString.PadLeft(18, " ")
 
-                sParty2Count = Val(MLdr("Party2") & "").ToString.PadLeft(14, " ")
+                    sParty2Count = Val(MLdr("Party2") & "").ToString.PadLeft(14, " ")
 
-                WriteReportEntry(sLicCount & sParty1Count & sParty2Count)
+                    WriteReportEntry(sLicCount & sParty1Count & sParty2Count)
 
-            Next
+                Next
 
-            WriteReportEntry("")
-            mReportWriter.Flush()
+                WriteReportEntry("")
+                mReportWriter.Flush()
 
-            MLdt.Clear()
+                MLdt.Clear()
 
-        End If
-
-        ' Closing the writer flushes it and also closes mReportFile.
-        mReportWriter.Close()
+            End If
+        Finally
+            ' Closing the writer flushes it and also closes mReportFile.
+            mReportWriter.Close()
+        End Try
 
         MLcmd.Dispose()
         MessageBox.Show("Marriage License Report Written")
@@ -857,52 +859,54 @@ Public Module GlobalMethods
         mReportFile = New FileStream(sPath & "\TitlesBalancingReport.txt", FileMode.Create)
         mReportWriter = New StreamWriter(mReportFile)
 
-        WriteReportEntry("------------------- TITLES AND LIENS COUNTS FOR SAMPLE REGION ------------------")
+        Try
+            WriteReportEntry("------------------- TITLES AND LIENS COUNTS FOR SAMPLE REGION ------------------")
 
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Titles"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of Titles: " & iCount & vbCrLf)
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Titles"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of Titles: " & iCount & vbCrLf)
 
-        sIssueDate = String.Empty
-        sSql = "SELECT TOP 1 IssueDate FROM Titles WHERE IssueDate IS NOT NULL ORDER BY IssueDate"
-        cmd.CommandText = sSql
-        ' The Date from ExecuteScalar is converted to String implicitly. An empty Titles table
-        ' gives Nothing, which the check below skips.
-        sIssueDate = cmd.ExecuteScalar()
-        If Not String.IsNullOrEmpty(sIssueDate) Then
-            ' Rebuilt as short date plus long time in the current culture.
-            sIssueDate = DateValue(sIssueDate).ToShortDateString & " " & TimeValue(sIssueDate).ToLongTimeString
-            WriteReportEntry("Earliest issued title date and time: " & sIssueDate & vbCrLf)
-        End If
+            sIssueDate = String.Empty
+            sSql = "SELECT TOP 1 IssueDate FROM Titles WHERE IssueDate IS NOT NULL ORDER BY IssueDate"
+            cmd.CommandText = sSql
+            ' The Date from ExecuteScalar is converted to String implicitly. An empty Titles table
+            ' gives Nothing, which the check below skips.
+            sIssueDate = cmd.ExecuteScalar()
+            If Not String.IsNullOrEmpty(sIssueDate) Then
+                ' Rebuilt as short date plus long time in the current culture.
+                sIssueDate = DateValue(sIssueDate).ToShortDateString & " " & TimeValue(sIssueDate).ToLongTimeString
+                WriteReportEntry("Earliest issued title date and time: " & sIssueDate & vbCrLf)
+            End If
 
-        sIssueLateDate = String.Empty
-        sSql = "SELECT TOP 1 IssueDate FROM Titles WHERE IssueDate IS NOT NULL ORDER BY IssueDate DESC"
-        cmd.CommandText = sSql
-        sIssueLateDate = cmd.ExecuteScalar()
-        If Not String.IsNullOrEmpty(sIssueLateDate) Then
-            sIssueLateDate = DateValue(sIssueLateDate).ToShortDateString & " " & TimeValue(sIssueLateDate).ToLongTimeString
-            WriteReportEntry("Latest issued title date and time: " & sIssueLateDate & vbCrLf)
-        End If
+            sIssueLateDate = String.Empty
+            sSql = "SELECT TOP 1 IssueDate FROM Titles WHERE IssueDate IS NOT NULL ORDER BY IssueDate DESC"
+            cmd.CommandText = sSql
+            sIssueLateDate = cmd.ExecuteScalar()
+            If Not String.IsNullOrEmpty(sIssueLateDate) Then
+                sIssueLateDate = DateValue(sIssueLateDate).ToShortDateString & " " & TimeValue(sIssueLateDate).ToLongTimeString
+                WriteReportEntry("Latest issued title date and time: " & sIssueLateDate & vbCrLf)
+            End If
 
-        mReportWriter.Flush()
+            mReportWriter.Flush()
 
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Titles WHERE Cancelled = 1"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of cancelled titles: " & iCount & vbCrLf)
-        mReportWriter.Flush()
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Titles WHERE Cancelled = 1"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of cancelled titles: " & iCount & vbCrLf)
+            mReportWriter.Flush()
 
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM TitleLiens"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of liens for titles: " & iCount & vbCrLf)
-        mReportWriter.Flush()
-
-        mReportWriter.Close()
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM TitleLiens"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of liens for titles: " & iCount & vbCrLf)
+            mReportWriter.Flush()
+        Finally
+            mReportWriter.Close()
+        End Try
         cmd.Dispose()
         MessageBox.Show("Titles Balancing Report Written")
     End Sub
@@ -916,57 +920,60 @@ Public Module GlobalMethods
         mReportFile = New FileStream(sPath & "\DocCountsReport.txt", FileMode.Create)
         mReportWriter = New StreamWriter(mReportFile)
 
-        WriteReportEntry("------------------- DOC COUNTS FOR EXAMPLE REGION ------------------")
+        Try
+            WriteReportEntry("------------------- DOC COUNTS FOR EXAMPLE REGION ------------------")
 
-        Dim odt As DataTable
-        Dim oda As SqlDataAdapter
-        Dim sType As String
-        Dim sInstr As String
-        Dim sRecMin As String
-        Dim sRecMax As String
+            Dim odt As DataTable
+            Dim oda As SqlDataAdapter
+            Dim sType As String
+            Dim sInstr As String
+            Dim sRecMin As String
+            Dim sRecMax As String
 
-        odt = New DataTable
-        oda = New SqlDataAdapter
+            odt = New DataTable
+            oda = New SqlDataAdapter
 
-        ' COUNT(Code) counts DocInstruments rows, so a document listed twice under one code counts
-        ' twice. MIN and MAX cover the record dates of those documents.
-        sSql = "SELECT Code AS Type, [Name] AS Instrument, MIN(RecordDateTime) AS MINRECDATE, MAX(RecordDateTime) AS MAXRECDATE, COUNT(Code) AS [Count] FROM Instruments INNER JOIN DocInstruments ON Instruments.InstrumentID = DocInstruments.InstrumentID INNER JOIN Documents ON Documents.DocID = DocInstruments.DocID GROUP BY Code, [Name] ORDER BY Code"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Doc counts by instrument code:")
-            WriteReportEntry("TYPE                      MINRECDATE               MAXRECDATE                     COUNT")
-            WriteReportEntry("------------------------- ------------------------ ------------------------ -----------")
-            For Each odr In odt.Rows
-                sInstr = String.Empty
-                sRecMin = String.Empty
-                sRecMax = String.Empty
-                sType = String.Empty
-                If Not IsDBNull(odr("Type")) Then
-                    ' Here sInstr holds the Type code and sType the count. Columns are 26, 26, 26
-                    ' and 10 wide.
-                    sInstr = odr("Type").ToString.PadRight(26, " ")
-                End If
-                If Not IsDBNull(odr("MINRECDATE")) Then
-                    sRecMin = odr("MINRECDATE").ToString.PadRight(26, " ")
-                End If
-                If Not IsDBNull(odr("MAXRECDATE")) Then
-                    sRecMax = odr("MAXRECDATE").ToString.PadRight(26, " ")
-                End If
-                If Not IsDBNull(odr("COUNT")) Then
-                    sType = odr("COUNT").ToString.PadLeft(10, " ")
-                End If
-                ' Rows whose code is NULL are not written.
-                If Not String.IsNullOrEmpty(sInstr) Then
-                    WriteReportEntry(sInstr & sRecMin & sRecMax & sType)
-                End If
-            Next
-            WriteReportEntry("")
-            mReportWriter.Flush()
-            odt.Clear()
-        End If
-        mReportWriter.Close()
+            ' COUNT(Code) counts DocInstruments rows, so a document listed twice under one code counts
+            ' twice. MIN and MAX cover the record dates of those documents.
+            sSql = "SELECT Code AS Type, [Name] AS Instrument, MIN(RecordDateTime) AS MINRECDATE, MAX(RecordDateTime) AS MAXRECDATE, COUNT(Code) AS [Count] FROM Instruments INNER JOIN DocInstruments ON Instruments.InstrumentID = DocInstruments.InstrumentID INNER JOIN Documents ON Documents.DocID = DocInstruments.DocID GROUP BY Code, [Name] ORDER BY Code"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Doc counts by instrument code:")
+                WriteReportEntry("TYPE                      MINRECDATE               MAXRECDATE                     COUNT")
+                WriteReportEntry("------------------------- ------------------------ ------------------------ -----------")
+                For Each odr In odt.Rows
+                    sInstr = String.Empty
+                    sRecMin = String.Empty
+                    sRecMax = String.Empty
+                    sType = String.Empty
+                    If Not IsDBNull(odr("Type")) Then
+                        ' Here sInstr holds the Type code and sType the count. Columns are 26, 26, 26
+                        ' and 10 wide.
+                        sInstr = odr("Type").ToString.PadRight(26, " ")
+                    End If
+                    If Not IsDBNull(odr("MINRECDATE")) Then
+                        sRecMin = odr("MINRECDATE").ToString.PadRight(26, " ")
+                    End If
+                    If Not IsDBNull(odr("MAXRECDATE")) Then
+                        sRecMax = odr("MAXRECDATE").ToString.PadRight(26, " ")
+                    End If
+                    If Not IsDBNull(odr("COUNT")) Then
+                        sType = odr("COUNT").ToString.PadLeft(10, " ")
+                    End If
+                    ' Rows whose code is NULL are not written.
+                    If Not String.IsNullOrEmpty(sInstr) Then
+                        WriteReportEntry(sInstr & sRecMin & sRecMax & sType)
+                    End If
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+                odt.Clear()
+            End If
+        Finally
+            mReportWriter.Close()
+        End Try
         cmd.Dispose()
         MessageBox.Show("Report Written")
     End Sub
@@ -981,319 +988,322 @@ Public Module GlobalMethods
         mReportFile = New FileStream(sPath & "\BalancingReport.txt", FileMode.Create)
         mReportWriter = New StreamWriter(mReportFile)
 
-        WriteReportEntry("-------------- CONVERSION STATS FOR EXAMPLE REGION ------------------")
+        Try
+            WriteReportEntry("-------------- CONVERSION STATS FOR EXAMPLE REGION ------------------")
 
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Documents"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of Index Records Converted: " & iCount & vbCrLf)
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Documents"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of Index Records Converted: " & iCount & vbCrLf)
 
-        Dim sDocRecord As String = String.Empty
-        sSql = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime"
-        cmd.CommandText = sSql
-        sDocRecord = cmd.ExecuteScalar()
+            Dim sDocRecord As String = String.Empty
+            sSql = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime"
+            cmd.CommandText = sSql
+            sDocRecord = cmd.ExecuteScalar() & String.Empty
 
-        If Not String.IsNullOrEmpty(sDocRecord) Then
-            sDocRecord = DateValue(sDocRecord).ToShortDateString & " " & TimeValue(sDocRecord).ToLongTimeString
-            WriteReportEntry("First Recorded document date and time: " & sDocRecord)
-        End If
+            If Not String.IsNullOrEmpty(sDocRecord) Then
+                sDocRecord = DateValue(sDocRecord).ToShortDateString & " " & TimeValue(sDocRecord).ToLongTimeString
+                WriteReportEntry("First Recorded document date and time: " & sDocRecord)
+            End If
 
-        mReportWriter.Flush()
+            mReportWriter.Flush()
 
-        Dim sDocRecordLast As String = String.Empty
-        sSql = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime DESC"
-        cmd.CommandText = sSql
-        sDocRecordLast = cmd.ExecuteScalar()
-        If Not String.IsNullOrEmpty(sDocRecordLast) Then
-            sDocRecordLast = DateValue(sDocRecordLast).ToShortDateString & " " & TimeValue(sDocRecordLast).ToLongTimeString
-            WriteReportEntry("Last Recorded document date and time:  " & sDocRecordLast & vbCrLf)
-        End If
+            Dim sDocRecordLast As String = String.Empty
+            sSql = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime DESC"
+            cmd.CommandText = sSql
+            sDocRecordLast = cmd.ExecuteScalar() & String.Empty
+            If Not String.IsNullOrEmpty(sDocRecordLast) Then
+                sDocRecordLast = DateValue(sDocRecordLast).ToShortDateString & " " & TimeValue(sDocRecordLast).ToLongTimeString
+                WriteReportEntry("Last Recorded document date and time:  " & sDocRecordLast & vbCrLf)
+            End If
 
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Instruments"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Instrument types converted: " & iCount)
-        WriteReportEntry("")
-        mReportWriter.Flush()
-
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Receipts"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Total Receipts: " & iCount)
-
-        Dim iRecord As Integer = 0
-        ' Documents saved with ReceiptID 0 are counted as having no receipt. 0 is also what
-        ' GetReceiptID returns when no receipt number matches.
-        sSql = "SELECT COUNT(*) FROM Documents WHERE ReceiptID = 0"
-        cmd.CommandText = sSql
-        iRecord = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Records with no receipts: " & iRecord & vbCrLf)
-        mReportWriter.Flush()
-
-        Dim iLegal As Integer = 0
-        sSql = "SELECT COUNT(*) FROM Legals"
-        cmd.CommandText = sSql
-        iLegal = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Total Legals: " & iLegal)
-
-        iRecord = 0
-        ' Under SQL NOT IN rules, a single NULL DocID in Legals makes the test unknown for every
-        ' row and the count 0. The same holds for the Parties and Images checks below.
-        sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN(SELECT DocID FROM Legals)"
-        cmd.CommandText = sSql
-        iRecord = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Records with no Legals: " & iRecord)
-
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Subdivisions"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of Subdivisions converted: " & iCount)
-
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Cities"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of Cities converted: " & iCount & vbCrLf)
-        mReportWriter.Flush()
-
-        WriteReportEntry("")
-        mReportWriter.Flush()
-
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM RelatedDocs"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Total Related Docs: " & iCount)
-
-        WriteReportEntry("")
-        mReportWriter.Flush()
-
-        Dim iGrantor As Integer = 0
-        Dim iGrantee As Integer = 0
-        ' PartyType 1 is reported as grantor and 2 as grantee.
-        sSql = "SELECT COUNT(*) FROM Parties WHERE PartyType = 1"
-        cmd.CommandText = sSql
-        iGrantor = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Total Grantors: " & iGrantor)
-
-        sSql = "SELECT COUNT(*) FROM Parties WHERE PartyType = 2"
-        cmd.CommandText = sSql
-        iGrantee = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Total Grantees: " & iGrantee & vbCrLf)
-        mReportWriter.Flush()
-
-        Dim iParty As Integer = 0
-        Dim iNoGrantor As Integer = 0
-        Dim iNoGrantee As Integer = 0
-        sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Parties)"
-        cmd.CommandText = sSql
-        iParty = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Records with no parties: " & iParty)
-
-        sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Parties WHERE PartyType = 1)"
-        cmd.CommandText = sSql
-        iNoGrantor = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Records with no grantors: " & iNoGrantor)
-
-        sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Parties WHERE PartyType = 2)"
-        cmd.CommandText = sSql
-        iNoGrantee = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Records with no grantees: " & iNoGrantee & vbCrLf)
-        mReportWriter.Flush()
-
-        Dim sType As String
-        Dim sInstr As String
-        Dim odt As DataTable
-        Dim oda As SqlDataAdapter
-        Dim sTemp As String
-
-        oda = New SqlDataAdapter
-        odt = New DataTable
-
-        ' Lists instruments that no DocInstruments row refers to.
-        sSql = "SELECT InstrumentID, Name, Code From Instruments WHERE InstrumentID NOT IN (SELECT InstrumentID FROM DocInstruments) ORDER BY Name"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Instruments not used on Documents:")
-            WriteReportEntry("Code      Name")
-            For Each odr In odt.Rows
-                sInstr = odr("Name")
-                sType = odr("Code")
-                sType = sType.PadRight(10, " ")
-                WriteReportEntry(sType & sInstr)
-            Next
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Instruments"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Instrument types converted: " & iCount)
             WriteReportEntry("")
             mReportWriter.Flush()
-            odt.Clear()
-        End If
 
-        odt = New DataTable
-        ' Documents with a NULL RecordDateTime fall into one group whose year is NULL.
-        sSql = "SELECT DATEPART([YEAR] , RecordDateTime) AS Year, COUNT(Documents.DocID) AS DocCount FROM Documents GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Record counts by year:")
-            WriteReportEntry("Year     Total Records")
-            For Each odr In odt.Rows
-                Dim sYear As String = odr("Year")
-                ' Val followed by CDbl gives plain digits without grouping separators before
-                ' padding.
-                sTemp = CDbl(Val(odr("DocCount") & "")).ToString
-                sTemp = sTemp.PadLeft(12, " ")
-                WriteReportEntry(sYear & sTemp)
-            Next
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Receipts"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Total Receipts: " & iCount)
+
+            Dim iRecord As Integer = 0
+            ' Documents saved with ReceiptID 0 are counted as having no receipt. 0 is also what
+            ' GetReceiptID returns when no receipt number matches.
+            sSql = "SELECT COUNT(*) FROM Documents WHERE ReceiptID = 0"
+            cmd.CommandText = sSql
+            iRecord = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Records with no receipts: " & iRecord & vbCrLf)
+            mReportWriter.Flush()
+
+            Dim iLegal As Integer = 0
+            sSql = "SELECT COUNT(*) FROM Legals"
+            cmd.CommandText = sSql
+            iLegal = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Total Legals: " & iLegal)
+
+            iRecord = 0
+            ' Under SQL NOT IN rules, a single NULL DocID in Legals makes the test unknown for every
+            ' row and the count 0. The same holds for the Parties and Images checks below.
+            sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN(SELECT DocID FROM Legals)"
+            cmd.CommandText = sSql
+            iRecord = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Records with no Legals: " & iRecord)
+
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Subdivisions"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of Subdivisions converted: " & iCount)
+
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Cities"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of Cities converted: " & iCount & vbCrLf)
+            mReportWriter.Flush()
+
             WriteReportEntry("")
             mReportWriter.Flush()
-        End If
 
-        odt = New DataTable
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM RelatedDocs"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Total Related Docs: " & iCount)
 
-        ' Counts images, so a document with three images adds three. The next query counts each
-        ' document once.
-        sSql = "SELECT DATEPART([YEAR], RecordDateTime) AS Year, COUNT(ImageID) AS ImageCount FROM Documents INNER JOIN Images ON Documents.DocID = Images.DocID GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Image counts by year:")
-            WriteReportEntry("Year     Total Images")
-            For Each odr In odt.Rows
-                Dim sYear As String = odr("Year")
-                sTemp = CDbl(Val(odr("ImageCount") & "")).ToString
-                sTemp = sTemp.PadLeft(12, " ")
-                WriteReportEntry(sYear & sTemp)
-            Next
             WriteReportEntry("")
             mReportWriter.Flush()
-        End If
 
-        odt = New DataTable
+            Dim iGrantor As Integer = 0
+            Dim iGrantee As Integer = 0
+            ' PartyType 1 is reported as grantor and 2 as grantee.
+            sSql = "SELECT COUNT(*) FROM Parties WHERE PartyType = 1"
+            cmd.CommandText = sSql
+            iGrantor = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Total Grantors: " & iGrantor)
 
-        sSql = "SELECT DATEPART([YEAR], RecordDateTime) AS Year, COUNT(Documents.DocID) AS DocsWithImages FROM Documents WHERE Documents.DocID in (SELECT Images.DocID  FROM Images) GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Document counts with images by year:")
-            WriteReportEntry("Year     Docs with images")
-            For Each odr In odt.Rows
-                Dim sYear As String = odr("Year")
-                sTemp = CDbl(Val(odr("DocsWithImages") & "")).ToString
-                sTemp = sTemp.PadLeft(12, " ")
-                WriteReportEntry(sYear & sTemp)
-            Next
-            WriteReportEntry("")
+            sSql = "SELECT COUNT(*) FROM Parties WHERE PartyType = 2"
+            cmd.CommandText = sSql
+            iGrantee = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Total Grantees: " & iGrantee & vbCrLf)
             mReportWriter.Flush()
-        End If
 
-        odt = New DataTable
+            Dim iParty As Integer = 0
+            Dim iNoGrantor As Integer = 0
+            Dim iNoGrantee As Integer = 0
+            sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Parties)"
+            cmd.CommandText = sSql
+            iParty = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Records with no parties: " & iParty)
 
-        sSql = "SELECT DATEPART([YEAR], RecordDateTime) AS Year, COUNT(Documents.DocID) AS DocsWithoutImages FROM Documents WHERE Documents.DocID not in (SELECT Images.DocID  FROM Images) GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Document counts without images by year:")
-            WriteReportEntry("Year     Docs without images")
-            For Each odr In odt.Rows
-                Dim sYear As String = odr("Year")
-                sTemp = CDbl(Val(odr("DocsWithoutImages") & "")).ToString
-                sTemp = sTemp.PadLeft(12, " ")
-                WriteReportEntry(sYear & sTemp)
-            Next
-            WriteReportEntry("")
+            sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Parties WHERE PartyType = 1)"
+            cmd.CommandText = sSql
+            iNoGrantor = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Records with no grantors: " & iNoGrantor)
+
+            sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Parties WHERE PartyType = 2)"
+            cmd.CommandText = sSql
+            iNoGrantee = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Records with no grantees: " & iNoGrantee & vbCrLf)
             mReportWriter.Flush()
-        End If
 
-        odt = New DataTable
-        sSql = "SELECT COUNT(*) AS DocCount, DeptName, DepartmentID FROM Documents INNER JOIN Departments ON Documents.DepartmentID = Departments.DeptID GROUP BY DeptName, DepartmentID ORDER BY DeptName"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Record counts by department:")
-            WriteReportEntry("Records       Department")
-            For Each odr In odt.Rows
-                sTemp = CDbl(Val(odr("DocCount") & "")).ToString
-                Dim sDept As String = odr("DeptName")
-                sTemp = sTemp.PadLeft(8, " ")
-                WriteReportEntry(sTemp & "       " & sDept)
-            Next
-            WriteReportEntry("")
+            Dim sType As String
+            Dim sInstr As String
+            Dim odt As DataTable
+            Dim oda As SqlDataAdapter
+            Dim sTemp As String
+
+            oda = New SqlDataAdapter
+            odt = New DataTable
+
+            ' Lists instruments that no DocInstruments row refers to.
+            sSql = "SELECT InstrumentID, Name, Code From Instruments WHERE InstrumentID NOT IN (SELECT InstrumentID FROM DocInstruments) ORDER BY Name"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Instruments not used on Documents:")
+                WriteReportEntry("Code      Name")
+                For Each odr In odt.Rows
+                    sInstr = odr("Name")
+                    sType = odr("Code")
+                    sType = sType.PadRight(10, " ")
+                    WriteReportEntry(sType & sInstr)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+                odt.Clear()
+            End If
+
+            odt = New DataTable
+            ' Documents with a NULL RecordDateTime fall into one group whose year is NULL.
+            sSql = "SELECT DATEPART([YEAR] , RecordDateTime) AS Year, COUNT(Documents.DocID) AS DocCount FROM Documents GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Record counts by year:")
+                WriteReportEntry("Year     Total Records")
+                For Each odr In odt.Rows
+                    Dim sYear As String = odr("Year") & String.Empty
+                    ' Val followed by CDbl gives plain digits without grouping separators before
+                    ' padding.
+                    sTemp = CDbl(Val(odr("DocCount") & "")).ToString
+                    sTemp = sTemp.PadLeft(12, " ")
+                    WriteReportEntry(sYear & sTemp)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            odt = New DataTable
+
+            ' Counts images, so a document with three images adds three. The next query counts each
+            ' document once.
+            sSql = "SELECT DATEPART([YEAR], RecordDateTime) AS Year, COUNT(ImageID) AS ImageCount FROM Documents INNER JOIN Images ON Documents.DocID = Images.DocID GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Image counts by year:")
+                WriteReportEntry("Year     Total Images")
+                For Each odr In odt.Rows
+                    Dim sYear As String = odr("Year") & String.Empty
+                    sTemp = CDbl(Val(odr("ImageCount") & "")).ToString
+                    sTemp = sTemp.PadLeft(12, " ")
+                    WriteReportEntry(sYear & sTemp)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            odt = New DataTable
+
+            sSql = "SELECT DATEPART([YEAR], RecordDateTime) AS Year, COUNT(Documents.DocID) AS DocsWithImages FROM Documents WHERE Documents.DocID in (SELECT Images.DocID  FROM Images) GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Document counts with images by year:")
+                WriteReportEntry("Year     Docs with images")
+                For Each odr In odt.Rows
+                    Dim sYear As String = odr("Year") & String.Empty
+                    sTemp = CDbl(Val(odr("DocsWithImages") & "")).ToString
+                    sTemp = sTemp.PadLeft(12, " ")
+                    WriteReportEntry(sYear & sTemp)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            odt = New DataTable
+
+            sSql = "SELECT DATEPART([YEAR], RecordDateTime) AS Year, COUNT(Documents.DocID) AS DocsWithoutImages FROM Documents WHERE Documents.DocID not in (SELECT Images.DocID  FROM Images) GROUP BY DATEPART([YEAR], RecordDateTime) ORDER BY DATEPART([YEAR], RecordDateTime)"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Document counts without images by year:")
+                WriteReportEntry("Year     Docs without images")
+                For Each odr In odt.Rows
+                    Dim sYear As String = odr("Year") & String.Empty
+                    sTemp = CDbl(Val(odr("DocsWithoutImages") & "")).ToString
+                    sTemp = sTemp.PadLeft(12, " ")
+                    WriteReportEntry(sYear & sTemp)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            odt = New DataTable
+            sSql = "SELECT COUNT(*) AS DocCount, DeptName, DepartmentID FROM Documents INNER JOIN Departments ON Documents.DepartmentID = Departments.DeptID GROUP BY DeptName, DepartmentID ORDER BY DeptName"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Record counts by department:")
+                WriteReportEntry("Records       Department")
+                For Each odr In odt.Rows
+                    sTemp = CDbl(Val(odr("DocCount") & "")).ToString
+                    Dim sDept As String = odr("DeptName")
+                    sTemp = sTemp.PadLeft(8, " ")
+                    WriteReportEntry(sTemp & "       " & sDept)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            odt = New DataTable
+            sSql = "SELECT DeptName, COUNT(ImageID) AS ImageCount FROM Departments INNER JOIN Documents ON Departments.DeptID = Documents.DepartmentID INNER JOIN Images ON Documents.DocID = Images.DocID GROUP BY DeptName ORDER BY DeptName"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+                WriteReportEntry("Image counts by department:")
+                WriteReportEntry("Images        Department")
+                For Each odr In odt.Rows
+                    sTemp = CDbl(Val(odr("ImageCount") & "")).ToString
+                    Dim sDept As String = odr("DeptName")
+                    sTemp = sTemp.PadLeft(8, " ")
+                    WriteReportEntry(sTemp & "       " & sDept)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            odt = New DataTable
+            ' A DocNumber qualifies when it occurs more than once anywhere in Documents, across
+            ' departments. The outer grouping then splits it per department, so a number held once in
+            ' each of two departments shows two rows with a count of 1.
+            sSql = "SELECT DocNumber, DeptName, COUNT(DocNumber) AS dupes FROM DOCUMENTS INNER JOIN " & _
+                   "Departments ON Documents.DepartmentID = Departments.DeptID WHERE " & _
+                   "(DocNumber IN (SELECT DocNumber FROM Documents AS temp GROUP BY DocNumber " & _
+                   "HAVING (COUNT(DocID) > 1))) GROUP BY DocNumber, DeptName ORDER BY DocNumber"
+            cmd.CommandText = sSql
+            oda.SelectCommand = cmd
+            oda.Fill(odt)
+            If odt.Rows.Count > 0 Then
+
+                WriteReportEntry("Duplicate doc numbers:")
+                WriteReportEntry("DocNumber           Department          Duplicates")
+                For Each odr In odt.Rows
+                    Dim sDocNumber = CStr(odr("DocNumber"))
+                    Dim sDeptName = CStr(odr("DeptName"))
+                    ' Width 3 holds counts up to 999. Larger counts widen the line.
+                    Dim sDupes = (CDbl(Val(odr("dupes") & ""))).ToString
+
+                    sDocNumber = sDocNumber.PadRight(20, " ")
+                    sDeptName = sDeptName.PadRight(20, " ")
+                    sDupes = sDupes.PadLeft(3, " ")
+
+                    WriteReportEntry(sDocNumber & sDeptName & sDupes)
+                Next
+                WriteReportEntry("")
+                mReportWriter.Flush()
+            End If
+
+            iCount = 0
+            sSql = "SELECT COUNT(*) FROM Images"
+            cmd.CommandText = sSql
+            iCount = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Total Images: " & iCount)
+
+            iRecord = 0
+            sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Images)"
+            cmd.CommandText = sSql
+            iRecord = Val(cmd.ExecuteScalar & "")
+            WriteReportEntry("Number of Records without Images: " & iRecord & vbCrLf)
             mReportWriter.Flush()
-        End If
 
-        odt = New DataTable
-        sSql = "SELECT DeptName, COUNT(ImageID) AS ImageCount FROM Departments INNER JOIN Documents ON Departments.DeptID = Documents.DepartmentID INNER JOIN Images ON Documents.DocID = Images.DocID GROUP BY DeptName ORDER BY DeptName"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-            WriteReportEntry("Image counts by department:")
-            WriteReportEntry("Images        Department")
-            For Each odr In odt.Rows
-                sTemp = CDbl(Val(odr("ImageCount") & "")).ToString
-                Dim sDept As String = odr("DeptName")
-                sTemp = sTemp.PadLeft(8, " ")
-                WriteReportEntry(sTemp & "       " & sDept)
-            Next
-            WriteReportEntry("")
-            mReportWriter.Flush()
-        End If
-
-        odt = New DataTable
-        ' A DocNumber qualifies when it occurs more than once anywhere in Documents, across
-        ' departments. The outer grouping then splits it per department, so a number held once in
-        ' each of two departments shows two rows with a count of 1.
-        sSql = "SELECT DocNumber, DeptName, COUNT(DocNumber) AS dupes FROM DOCUMENTS INNER JOIN " & _
-               "Departments ON Documents.DepartmentID = Departments.DeptID WHERE " & _
-               "(DocNumber IN (SELECT DocNumber FROM Documents AS temp GROUP BY DocNumber " & _
-               "HAVING (COUNT(DocID) > 1))) GROUP BY DocNumber, DeptName ORDER BY DocNumber"
-        cmd.CommandText = sSql
-        oda.SelectCommand = cmd
-        oda.Fill(odt)
-        If odt.Rows.Count > 0 Then
-
-            WriteReportEntry("Duplicate doc numbers:")
-            WriteReportEntry("DocNumber           Department          Duplicates")
-            For Each odr In odt.Rows
-                Dim sDocNumber = CStr(odr("DocNumber"))
-                Dim sDeptName = CStr(odr("DeptName"))
-                ' Width 3 holds counts up to 999. Larger counts widen the line.
-                Dim sDupes = (CDbl(Val(odr("dupes") & ""))).ToString
-
-                sDocNumber = sDocNumber.PadRight(20, " ")
-                sDeptName = sDeptName.PadRight(20, " ")
-                sDupes = sDupes.PadLeft(3, " ")
-
-                WriteReportEntry(sDocNumber & sDeptName & sDupes)
-            Next
-            WriteReportEntry("")
-            mReportWriter.Flush()
-        End If
-
-        iCount = 0
-        sSql = "SELECT COUNT(*) FROM Images"
-        cmd.CommandText = sSql
-        iCount = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Total Images: " & iCount)
-
-        iRecord = 0
-        sSql = "SELECT COUNT(*) FROM Documents WHERE DocID NOT IN (SELECT DocID FROM Images)"
-        cmd.CommandText = sSql
-        iRecord = Val(cmd.ExecuteScalar & "")
-        WriteReportEntry("Number of Records without Images: " & iRecord & vbCrLf)
-        mReportWriter.Flush()
-
-        mReportWriter.Close()
+        Finally
+            mReportWriter.Close()
+        End Try
         cmd.Dispose()
         MessageBox.Show("Report Written")
     End Sub
@@ -1424,7 +1434,7 @@ Public Module GlobalMethods
         End Try
     End Sub
 
-    Public Sub InsertReceiptItem(receiptID As Integer, iDocID As Integer, iInstID As Integer, totalFees As Integer, docNum As String)
+    Public Sub InsertReceiptItem(receiptID As Integer, iDocID As Integer, iInstID As Integer, totalFees As Decimal, docNum As String)
         Try
             Dim recieptItem As New ReceiptItem With {
                     .ReceiptID = receiptID,

@@ -66,7 +66,7 @@ Public Class ImageTextValidator
                     Try
                         IO.File.Copy(scrFileNamePath, FullPath & "\" & FileName, True)
                     Catch ex As Exception
-                        frmMain.WriteLogEntry("Overwriting file " + FileName)
+                        frmMain.WriteLogEntry("Could not overwrite file " + FileName + ": " + ex.Message)
                     End Try
                 Else
                     IO.File.Copy(scrFileNamePath, FullPath & "\" & FileName, True)
@@ -87,7 +87,7 @@ Public Class ImageTextValidator
                     ' If Move throws, the source file stays where it was.
                     IO.File.Move(scrFileNamePath, FullPath & "\" & FileName)
                 Catch ex As Exception
-                    frmMain.WriteLogEntry(FileName + " image file already exists")
+                    frmMain.WriteLogEntry(FileName + " image file could not be moved: " + ex.Message)
                 End Try
             End If
 

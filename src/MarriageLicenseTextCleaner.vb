@@ -12,7 +12,7 @@ Public Class MarriageLicenseTextCleaner
         Dim sTempResidenceState As String = String.Empty
 
         For Each dirtyField As DirtyFieldData In dirtyFields
-            Select Case dirtyField.FieldName
+            Select Case dirtyField.FieldName.ToString()
                 Case "DocNumber"
                     Dim sDocNumber As String = dirtyField.SingleValue
                     oCleanedUpMarriageLicense.LicenseNumber = sDocNumber
@@ -88,15 +88,15 @@ Public Class MarriageLicenseTextCleaner
 
                 Case "ResidenceAddress"
                     ' The line is split from the right. "123 Main St Springfield, TX 75001" gives
-                    ' zip "75001", state " TX" (with its leading space kept), city "Springfield"
-                    ' and street "123 Main St". The city is only the last word.
+                    ' zip "75001", state "TX", city "Springfield" and street "123 Main St". The
+                    ' city is only the last word.
                     sTempResidenceStreet = dirtyField.SingleValue
-                    Dim sResidence = sTempResidenceStreet
+                    Dim sResidence = sTempResidenceStreet & String.Empty
 
                     ' parse zip...
                     If (IsNumeric(Right(sResidence, 4))) Then
                         ' has a zip code at end
-                        sTempResidenceZip = sResidence.Substring(sResidence.LastIndexOf(" "), (sResidence.Length - sResidence.LastIndexOf(" ")))
+                        sTempResidenceZip = sResidence.Substring(sResidence.LastIndexOf(" ") + 1)
                         ' remove zip from end of string so we now have City State
                         sResidence = Trim(sResidence.Substring(0, (sResidence.Length - sTempResidenceZip.Length)))
                         ' trim Zip
@@ -104,7 +104,7 @@ Public Class MarriageLicenseTextCleaner
 
                         If (sResidence.Contains(" ")) Then
                             ' parse State
-                            sTempResidenceState = sResidence.Substring(sResidence.LastIndexOf(" "), (sResidence.Length - sResidence.LastIndexOf(" ")))
+                            sTempResidenceState = sResidence.Substring(sResidence.LastIndexOf(" ") + 1)
                             ' remove State from end of string so we now have City
                             sResidence = Trim(sResidence.Substring(0, sResidence.LastIndexOf(" ")))
                         End If

@@ -8,7 +8,7 @@ Public Class MarriagePartyParentTextCleaner
         Dim oCleanedUpMarriagePartyParent As New CleanedUpMarriagePartyParent
 
         For Each dirtyField As DirtyFieldData In dirtyFields
-            Select Case dirtyField.FieldName
+            Select Case dirtyField.FieldName.ToString()
                 Case "DocNumber"
 
                 Case "Type"

@@ -95,7 +95,8 @@ Public Class MarriagePartyTextCleaner
 					strData = field.SingleValue
 					cleanParty.BirthPlace = strData
 				Case DocumentTextCleaner.Field.CourtType
-
+					strData = field.SingleValue
+					cleanParty.CourtType = strData
 				Case DocumentTextCleaner.Field.PreviousMarriageLocation
 					strData = field.SingleValue
 					cleanParty.PreviousMarriageLocation = strData
@@ -108,8 +109,7 @@ Public Class MarriagePartyTextCleaner
 					strData = field.SingleValue
 					cleanParty.County = strData
 				Case DocumentTextCleaner.Field.Race
-					strData = field.SingleValue
-					cleanParty.CourtType = strData
+
 				Case DocumentTextCleaner.Field.MaritalStatus
 
 				Case DocumentTextCleaner.Field.DivorceLocation

@@ -9,7 +9,7 @@ Public Class MarriageWitnessTextCleaner
 
         For Each field As DirtyFieldData In dirtyFields
 
-            Select Case field.FieldName
+            Select Case field.FieldName.ToString()
                 Case "DocNumber"
 
                 Case "LicenseID"

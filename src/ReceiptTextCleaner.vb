@@ -6,7 +6,7 @@ Public Class ReceiptTextCleaner
 		Dim cleanReceipt As New CleanedUpReceipt
 		Dim strData As String = String.Empty
 		For Each field As DirtyFieldData In dirtyFields
-			Select Case field.FieldName
+			Select Case field.FieldName.ToString()
 				Case "ReceiptNumber"
 
 				Case "DocNumber"

@@ -104,6 +104,7 @@ Public Class frmMain
             cboDepartments.Items.Add(rs.Item("DeptName") & "")
         Loop
         rs.Close()
+        conn.Close()
     End Sub
 
 #End Region
@@ -267,86 +268,87 @@ Public Class frmMain
         WriteLogEntry("Begin conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
         ' Sections run in this fixed order, one after another, on the UI thread. Any exception
         ' ends the run at that point, including the NotImplementedException branches below. When
-        ' that happens the end entry is not written, the log writer stays open, the form stays
-        ' disabled with the wait cursor, and both connections stay open.
-        If (chkInst.Checked) Then
-            ' do we have any instruments to convert?
-            WriteLogEntry("Converting instruments...")
-            ConvertInstruments(conn, sqlConn)
-        End If
-        If (chkSubdiv.Checked) Then
-            ' do we have any subdivisions to convert?
-            WriteLogEntry("Converting subdivisions...")
-            ' The designer creates chkSubdiv, chkCust, chkPartyAddress, chkParcel and chkML
-            ' disabled. These throwing branches are reached only if one of those boxes gets
-            ' enabled.
-            Throw New NotImplementedException("City/Subdivisions processor is not set up yet!")
-        End If
-        If (chkDocs.Checked) Then
-            ' convert the documents
-            WriteLogEntry("Converting documents...")
-            ConvertDocs(conn, sqlConn)
-        End If
-        If (chkLegal.Checked) Then
-            ' convert the legals
-            WriteLogEntry("Converting legals...")
-            ConvertLegals(conn, sqlConn)
-        End If
-        If (chkNames.Checked) Then
-            ' import from text files 
-            WriteLogEntry("Converting parties...")
-            ConvertParties(conn, sqlConn)
-        End If
-        If (chkCust.Checked) Then
-            ' convert map data
-            WriteLogEntry("Converting Map Data...")
-            Throw New NotImplementedException("Map Data processor is not set up yet!")
-        End If
-        ' chkPartyAddress is the box captioned "Redactions". Likewise chkCust is "Map Data" and
-        ' chkParcel is "ER Text", so these control names do not match the sections they pick.
-        If (chkPartyAddress.Checked) Then
-            ' convert redactions
-            WriteLogEntry("Converting Redactions...")
-            Throw New NotImplementedException("Redactions processor is not set up yet!")
-        End If
-        If (chkRelated.Checked) Then
-            ' convert related documents
-            WriteLogEntry("Converting related docs...")
-            ConvertRelatedDocs(conn, sqlConn)
-        End If
-        If (chkParcel.Checked) Then
-            ' convert ER text
-            WriteLogEntry("Converting ER Text...")
-            Throw New NotImplementedException("ER Text processor is not set up yet!")
-        End If
+        ' that happens the end entry is not written, but the log writer and both connections are
+        ' still closed and the form is enabled again.
+        Try
+            If (chkInst.Checked) Then
+                ' do we have any instruments to convert?
+                WriteLogEntry("Converting instruments...")
+                ConvertInstruments(conn, sqlConn)
+            End If
+            If (chkSubdiv.Checked) Then
+                ' do we have any subdivisions to convert?
+                WriteLogEntry("Converting subdivisions...")
+                ' The designer creates chkSubdiv, chkCust, chkPartyAddress, chkParcel and chkML
+                ' disabled. These throwing branches are reached only if one of those boxes gets
+                ' enabled.
+                Throw New NotImplementedException("City/Subdivisions processor is not set up yet!")
+            End If
+            If (chkDocs.Checked) Then
+                ' convert the documents
+                WriteLogEntry("Converting documents...")
+                ConvertDocs(conn, sqlConn)
+            End If
+            If (chkLegal.Checked) Then
+                ' convert the legals
+                WriteLogEntry("Converting legals...")
+                ConvertLegals(conn, sqlConn)
+            End If
+            If (chkNames.Checked) Then
+                ' import from text files 
+                WriteLogEntry("Converting parties...")
+                ConvertParties(conn, sqlConn)
+            End If
+            If (chkCust.Checked) Then
+                ' convert map data
+                WriteLogEntry("Converting Map Data...")
+                Throw New NotImplementedException("Map Data processor is not set up yet!")
+            End If
+            ' chkPartyAddress is the box captioned "Redactions". Likewise chkCust is "Map Data" and
+            ' chkParcel is "ER Text", so these control names do not match the sections they pick.
+            If (chkPartyAddress.Checked) Then
+                ' convert redactions
+                WriteLogEntry("Converting Redactions...")
+                Throw New NotImplementedException("Redactions processor is not set up yet!")
+            End If
+            If (chkRelated.Checked) Then
+                ' convert related documents
+                WriteLogEntry("Converting related docs...")
+                ConvertRelatedDocs(conn, sqlConn)
+            End If
+            If (chkParcel.Checked) Then
+                ' convert ER text
+                WriteLogEntry("Converting ER Text...")
+                Throw New NotImplementedException("ER Text processor is not set up yet!")
+            End If
 
-        If (chkML.Checked) Then
-            ' convert marriage licenses
-            WriteLogEntry("Converting marriage licenses...")
-            Throw New NotImplementedException("Marriage Licenses processor is not set up yet!")
-        End If
+            If (chkML.Checked) Then
+                ' convert marriage licenses
+                WriteLogEntry("Converting marriage licenses...")
+                Throw New NotImplementedException("Marriage Licenses processor is not set up yet!")
+            End If
 
-        If (chkImages.Checked) Then
-            ' do we have any images to convert?
-            WriteLogEntry("Converting images...")
-            ConvertImages(conn, sqlConn)
-        End If
-        ' do a wrap up activity
-        WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & Environment.NewLine & Environment.NewLine)
-
-        ' close the log files
-        mLogWriter.Flush()
-        mLogWriter.Close()
-        UpdateStatus("Conversion complete!", True)
-
-        ' enable the form
-        Cursor = Cursors.Default
-        SetFormState(True)
-        ' close connections to ODBC source and SQL 
-        conn.Close()
-        conn.Dispose()
-        sqlConn.Close()
-        sqlConn.Dispose()
+            If (chkImages.Checked) Then
+                ' do we have any images to convert?
+                WriteLogEntry("Converting images...")
+                ConvertImages(conn, sqlConn)
+            End If
+            ' do a wrap up activity
+            WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & Environment.NewLine & Environment.NewLine)
+            UpdateStatus("Conversion complete!", True)
+        Finally
+            ' close the log files
+            mLogWriter.Flush()
+            mLogWriter.Close()
+            ' enable the form
+            Cursor = Cursors.Default
+            SetFormState(True)
+            ' close connections to ODBC source and SQL 
+            conn.Close()
+            conn.Dispose()
+            sqlConn.Close()
+            sqlConn.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -395,14 +397,17 @@ Public Class frmMain
         ' open the connection to database
         sqlConn.Open()
         ' Set after Open, so a failed connection throws with the cursor unchanged. An exception
-        ' from the report leaves the wait cursor set and the connection open.
+        ' from the report still resets the cursor and closes the connection.
         Cursor = Cursors.WaitCursor
 
-        DoDocCountsReport(sqlConn, logFolder)
-        Cursor = Cursors.Default
-        ' close the connection
-        sqlConn.Close()
-        sqlConn.Dispose()
+        Try
+            DoDocCountsReport(sqlConn, logFolder)
+        Finally
+            Cursor = Cursors.Default
+            ' close the connection
+            sqlConn.Close()
+            sqlConn.Dispose()
+        End Try
     End Sub
 
     Public Sub CreateMarriageLicenseReport()
@@ -424,11 +429,14 @@ Public Class frmMain
         sqlConn.Open()
         Cursor = Cursors.WaitCursor
 
-        DoMarriageLicenseBalanceReport(sqlConn, logFolder)
-        Cursor = Cursors.Default
-        ' close the connection
-        sqlConn.Close()
-        sqlConn.Dispose()
+        Try
+            DoMarriageLicenseBalanceReport(sqlConn, logFolder)
+        Finally
+            Cursor = Cursors.Default
+            ' close the connection
+            sqlConn.Close()
+            sqlConn.Dispose()
+        End Try
     End Sub
 
     Public Sub CreateTitlesReport()
@@ -450,11 +458,14 @@ Public Class frmMain
         sqlConn.Open()
         Cursor = Cursors.WaitCursor
 
-        DoTitlesBalancingReport(sqlConn, logFolder)
-        Cursor = Cursors.Default
-        ' close the connection
-        sqlConn.Close()
-        sqlConn.Dispose()
+        Try
+            DoTitlesBalancingReport(sqlConn, logFolder)
+        Finally
+            Cursor = Cursors.Default
+            ' close the connection
+            sqlConn.Close()
+            sqlConn.Dispose()
+        End Try
     End Sub
 
     Public Sub CreateConversionReport()
@@ -476,11 +487,14 @@ Public Class frmMain
         sqlConn.Open()
         Cursor = Cursors.WaitCursor
 
-        DoConversionReport(sqlConn, logFolder)
-        Cursor = Cursors.Default
-        ' close the connection
-        sqlConn.Close()
-        sqlConn.Dispose()
+        Try
+            DoConversionReport(sqlConn, logFolder)
+        Finally
+            Cursor = Cursors.Default
+            ' close the connection
+            sqlConn.Close()
+            sqlConn.Dispose()
+        End Try
 
     End Sub
 

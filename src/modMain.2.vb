@@ -96,19 +96,21 @@ Partial Module modMain
         totalCount = dtbl.Rows.Count
 
         dr = selCmd.ExecuteReader
-        currentCount = 0
-        Do While dr.Read
-            ' currentCount is passed before it is incremented, so the first row reports 0 of
-            ' totalCount.
-            ProcessLegalRecords(dr, conDest, currentCount, totalCount)
-            currentCount += 1
-            ' Lets the form repaint the status text between records during the long loop.
-            Application.DoEvents()
-        Loop
-
-        dr.Close()
-        selCmd.Dispose()
-        destCmd.Dispose()
+        Try
+            currentCount = 0
+            Do While dr.Read
+                ' currentCount is passed before it is incremented, so the first row reports 0 of
+                ' totalCount.
+                ProcessLegalRecords(dr, conDest, currentCount, totalCount)
+                currentCount += 1
+                ' Lets the form repaint the status text between records during the long loop.
+                Application.DoEvents()
+            Loop
+        Finally
+            dr.Close()
+            selCmd.Dispose()
+            destCmd.Dispose()
+        End Try
     End Sub
 
     Public Sub ProcessLegalRecords(dr As OdbcDataReader, conDest As SqlConnection,
@@ -181,16 +183,18 @@ Partial Module modMain
         totalCount = dtbl.Rows.Count
 
         dr = selCmd.ExecuteReader
-        currentCount = 0
-        Do While dr.Read
-            ProcessRelatedRecords(dr, conDest, currentCount, totalCount)
-            currentCount += 1
-            Application.DoEvents()
-        Loop
-
-        dr.Close()
-        selCmd.Dispose()
-        destCmd.Dispose()
+        Try
+            currentCount = 0
+            Do While dr.Read
+                ProcessRelatedRecords(dr, conDest, currentCount, totalCount)
+                currentCount += 1
+                Application.DoEvents()
+            Loop
+        Finally
+            dr.Close()
+            selCmd.Dispose()
+            destCmd.Dispose()
+        End Try
     End Sub
 
     Public Sub ProcessRelatedRecords(dr As OdbcDataReader, conDest As SqlConnection,

@@ -125,7 +125,7 @@ Partial Module modMain
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.Date
             licenseData.FieldName = Field.RecordedDate
-            licenseData.SingleValue = appDateString
+            licenseData.SingleValue = recordedDateString
             dirtys.Add(licenseData)
 
             'Ceremony type
@@ -133,11 +133,11 @@ Partial Module modMain
             Dim ceremonyTypeString As String = String.Empty
             ' The ceremony flags are tested in the order civil, religious, self, and the first one
             ' equal to "true" is used. If none match, the cleaner gets an empty ceremony type.
-            If odbRdr("CeremonyCivil") = "true" Then
+            If Not IsDBNull(odbRdr("CeremonyCivil")) AndAlso odbRdr("CeremonyCivil") = "true" Then
                 ceremonyTypeString = "Civil"
-            ElseIf odbRdr("CeremonyReligious") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("CeremonyReligious")) AndAlso odbRdr("CeremonyReligious") = "true" Then
                 ceremonyTypeString = "Religious"
-            ElseIf odbRdr("CeremonySelf") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("CeremonySelf")) AndAlso odbRdr("CeremonySelf") = "true" Then
                 ceremonyTypeString = "Self"
             Else
                 'No value set
@@ -293,7 +293,9 @@ Partial Module modMain
             Try
                 ConversionStorage.DataController.MarriageLicense.StoreLicenses(dbMarriageLicenseList)
             Catch ex As Exception
-
+                ' Without the license there is no id to link its parties to, so the row is skipped.
+                ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, "Exception occurred writing marriage license record", ex, "Exception")
+                Continue Do
             End Try
 
 
@@ -459,16 +461,16 @@ Partial Module modMain
             ' license, passport, other. ProofTypeID becomes 3, 1, 2 or 5, and stays 0 when no flag
             ' is set. For Other, the description comes from BrideOtherSpecify and stays empty if
             ' that is null.
-            If Not IsDBNull(odbRdr("BrideBirtCert")) And odbRdr("BrideBirtCert") = "true" Then
+            If Not IsDBNull(odbRdr("BrideBirtCert")) AndAlso odbRdr("BrideBirtCert") = "true" Then
                 brideProofTypeString = "Birth Certificate"
                 brideProofTypeIntString = 3
-            ElseIf Not IsDBNull(odbRdr("BrideDriversLicense")) And odbRdr("BrideDriversLicense") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("BrideDriversLicense")) AndAlso odbRdr("BrideDriversLicense") = "true" Then
                 brideProofTypeString = "Drivers License"
                 brideProofTypeIntString = 1
-            ElseIf Not IsDBNull(odbRdr("BridePassport")) And odbRdr("BridePassport") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("BridePassport")) AndAlso odbRdr("BridePassport") = "true" Then
                 brideProofTypeString = "Passport"
                 brideProofTypeIntString = 2
-            ElseIf Not IsDBNull(odbRdr("BrideOther")) And odbRdr("BrideOther") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("BrideOther")) AndAlso odbRdr("BrideOther") = "true" Then
                 brideProofTypeIntString = 5
                 If Not IsDBNull(odbRdr("BrideOtherSpecify")) Then
                     brideProofTypeString = Trim(odbRdr("BrideOtherSpecify"))
@@ -798,6 +800,8 @@ Partial Module modMain
             'Save the document
             dbMarriagePartyList.Add(dbMarriageParty)
 
+            ' Parent rows are written only for a stored party, as they need its id.
+            Dim brideStored As Boolean = True
             Try
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(dbMarriagePartyList)
             Catch ex As Exception
@@ -808,7 +812,8 @@ Partial Module modMain
                 Dim errorGenerated As String = "Exception occurred writing bride record"
                 Dim dataFileLabel As String = "Marriage Licenses"
                 Dim dataFieldName As String = String.Empty
-
+                ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
+                brideStored = False
             End Try
 
             ' This is read right after the bride is stored and before the groom, because it takes
@@ -854,7 +859,7 @@ Partial Module modMain
             ' The full name is built as first, then " middle" only when a middle name exists, then
             ' a space and the last name. For example, "Ann", "", "Lee" gives "Ann Lee", and with
             ' "Marie" as middle it gives "Ann Marie Lee". With all three parts empty it gives " ".
-            brideFatherFullNameString = brideFatherFirstNameString & IIf(Not String.IsNullOrEmpty(brideFatherMiddleNameString), " " & SqlSafe(brideFatherMiddleNameString), "") & " " & brideFatherLastNameString
+            brideFatherFullNameString = brideFatherFirstNameString & IIf(Not String.IsNullOrEmpty(brideFatherMiddleNameString), " " & brideFatherMiddleNameString, "") & " " & brideFatherLastNameString
 
             If Not IsDBNull(odbRdr("BrideFathersStreetAddress")) Then
                 brideFathersStreetString = Trim(odbRdr("BrideFathersStreetAddress"))
@@ -862,7 +867,7 @@ Partial Module modMain
 
             ' The trimmed check turns the lone-space name from empty parts into "", so a parent
             ' row is written only when at least one name part is present.
-            If Not String.IsNullOrEmpty(Trim(brideFatherFullNameString)) Then
+            If brideStored AndAlso Not String.IsNullOrEmpty(Trim(brideFatherFullNameString)) Then
                 cmdText = "INSERT INTO MarriagePartyParents ([PartyID], [FullName],[FirstName], [MiddleName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @FirstName, @MiddleName, @LastName, @City, @Location, @State, @POB, @Type)"
                 sqlCmd.CommandText = cmdText
                 ' sqlCmd is shared with the later IDENT_CURRENT and MarriageEndReasons queries and
@@ -891,7 +896,7 @@ Partial Module modMain
                     Dim errorGenerated As String = "Exception occurred writing bride father record"
                     Dim dataFileLabel As String = "Marriage Licenses"
                     Dim dataFieldName As String = String.Empty
-
+                    ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
             End If
@@ -927,9 +932,9 @@ Partial Module modMain
                 brideMotherLastNameString = Trim(odbRdr("BrideMotherLastName"))
             End If
 
-            brideMotherFullNameString = brideMotherFirstNameString & IIf(Not String.IsNullOrEmpty(brideMotherMiddleNameString), " " & SqlSafe(brideMotherMiddleNameString), "") & " " & brideMotherLastNameString
+            brideMotherFullNameString = brideMotherFirstNameString & IIf(Not String.IsNullOrEmpty(brideMotherMiddleNameString), " " & brideMotherMiddleNameString, "") & " " & brideMotherLastNameString
 
-            If Not String.IsNullOrEmpty(Trim(brideMotherFullNameString)) Then
+            If brideStored AndAlso Not String.IsNullOrEmpty(Trim(brideMotherFullNameString)) Then
                 cmdText = "INSERT INTO MarriagePartyParents ([PartyID], [FullName], [FirstName], [MiddleName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @FirstName, @MiddleName, @LastName, @City, @Location, @State, @POB, @Type)"
                 sqlCmd.CommandText = cmdText
                 sqlCmd.Parameters.Clear()
@@ -953,7 +958,7 @@ Partial Module modMain
                     Dim errorGenerated As String = "Exception occurred writing bride mother record"
                     Dim dataFileLabel As String = "Marriage Licenses"
                     Dim dataFieldName As String = String.Empty
-
+                    ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
             End If
@@ -1105,16 +1110,16 @@ Partial Module modMain
             Dim groomProofTypeIntString As Integer = 0
             ' These are the same proof rules and ids as the bride's: 3 birth certificate, 1
             ' drivers license, 2 passport, 5 other, 0 none.
-            If Not IsDBNull(odbRdr("GroomBirthCertificate")) And odbRdr("GroomBirthCertificate") = "true" Then
+            If Not IsDBNull(odbRdr("GroomBirthCertificate")) AndAlso odbRdr("GroomBirthCertificate") = "true" Then
                 groomProofTypeString = "Birth Certificate"
                 groomProofTypeIntString = 3
-            ElseIf Not IsDBNull(odbRdr("GroomDriversLicense")) And odbRdr("GroomDriversLicense") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("GroomDriversLicense")) AndAlso odbRdr("GroomDriversLicense") = "true" Then
                 groomProofTypeString = "Drivers License"
                 groomProofTypeIntString = 1
-            ElseIf Not IsDBNull(odbRdr("GroomPassport")) And odbRdr("GroomPassport") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("GroomPassport")) AndAlso odbRdr("GroomPassport") = "true" Then
                 groomProofTypeString = "Passport"
                 groomProofTypeIntString = 2
-            ElseIf Not IsDBNull(odbRdr("GroomOther")) And odbRdr("GroomOther") = "true" Then
+            ElseIf Not IsDBNull(odbRdr("GroomOther")) AndAlso odbRdr("GroomOther") = "true" Then
                 groomProofTypeIntString = 5
                 If Not IsDBNull(odbRdr("GroomOtherSpecify")) Then
                     groomProofTypeString = Trim(odbRdr("GroomOtherSpecify"))
@@ -1434,15 +1439,17 @@ Partial Module modMain
                 .AltCity = String.Empty,
                 .AltCounty = String.Empty,
                 .BirthName = groomMarriageParty.BirthName,
-                .AltFirstName = brideMarriageParty.AltFirstName,
-                .AltMiddleName = brideMarriageParty.AltMiddleName,
-                .AltLastName = brideMarriageParty.AltLastName,
-                .FelonyLocation = brideMarriageParty.FelonlyLocation,
-                .HasFelonyConviction = brideMarriageParty.HasFelonyConviction}
+                .AltFirstName = groomMarriageParty.AltFirstName,
+                .AltMiddleName = groomMarriageParty.AltMiddleName,
+                .AltLastName = groomMarriageParty.AltLastName,
+                .FelonyLocation = groomMarriageParty.FelonlyLocation,
+                .HasFelonyConviction = groomMarriageParty.HasFelonyConviction}
 
             'Save the document
             dbGroomMarriagePartyList.Add(dbGroomMarriageParty)
 
+            ' Parent rows are written only for a stored party, as they need its id.
+            Dim groomStored As Boolean = True
             Try
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(dbGroomMarriagePartyList)
             Catch ex As Exception
@@ -1453,7 +1460,8 @@ Partial Module modMain
                 Dim errorGenerated As String = "Exception occurred writing groom record"
                 Dim dataFileLabel As String = "Marriage Licenses"
                 Dim dataFieldName As String = String.Empty
-
+                ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
+                groomStored = False
             End Try
 
             ' This is read after the groom store and before the groom parent inserts, for the same
@@ -1495,13 +1503,13 @@ Partial Module modMain
                 groomFatherLastNameString = Trim(odbRdr("GroomFatherLast"))
             End If
 
-            groomFatherFullNameString = groomFatherFirstNameString & IIf(Not String.IsNullOrEmpty(groomFatherMiddleNameString), " " & SqlSafe(groomFatherMiddleNameString), "") & " " & groomFatherLastNameString
+            groomFatherFullNameString = groomFatherFirstNameString & IIf(Not String.IsNullOrEmpty(groomFatherMiddleNameString), " " & groomFatherMiddleNameString, "") & " " & groomFatherLastNameString
 
             If Not IsDBNull(odbRdr("GroomFathersStreetAddress")) Then
                 groomFathersStreetString = Trim(odbRdr("GroomFathersStreetAddress"))
             End If
 
-            If Not String.IsNullOrEmpty(Trim(groomFatherFullNameString)) Then
+            If groomStored AndAlso Not String.IsNullOrEmpty(Trim(groomFatherFullNameString)) Then
                 cmdText = "INSERT INTO MarriagePartyParents ([PartyID], [FullName],[FirstName], [MiddleName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @FirstName, @MiddleName, @LastName, @City, @Location, @State, @POB, @Type)"
                 sqlCmd.CommandText = cmdText
                 sqlCmd.Parameters.Clear()
@@ -1525,7 +1533,7 @@ Partial Module modMain
                     Dim errorGenerated As String = "Exception occurred writing groom father record"
                     Dim dataFileLabel As String = "Marriage Licenses"
                     Dim dataFieldName As String = String.Empty
-
+                    ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
             End If
@@ -1563,9 +1571,9 @@ Partial Module modMain
                 groomMotherLastNameString = Trim(odbRdr("GroomMotherLast"))
             End If
 
-            groomMotherFullNameString = groomMotherFirstNameString & IIf(Not String.IsNullOrEmpty(groomMotherMiddleNameString), " " & SqlSafe(groomMotherMiddleNameString), "") & " " & groomMotherLastNameString
+            groomMotherFullNameString = groomMotherFirstNameString & IIf(Not String.IsNullOrEmpty(groomMotherMiddleNameString), " " & groomMotherMiddleNameString, "") & " " & groomMotherLastNameString
 
-            If Not String.IsNullOrEmpty(Trim(groomMotherFullNameString)) Then
+            If groomStored AndAlso Not String.IsNullOrEmpty(Trim(groomMotherFullNameString)) Then
                 cmdText = "INSERT INTO MarriagePartyParents ([PartyID], [FullName], [FirstName], [MiddleName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @FirstName, @MiddleName, @LastName, @City, @Location, @State, @POB, @Type)"
                 sqlCmd.CommandText = cmdText
                 sqlCmd.Parameters.Clear()
@@ -1589,7 +1597,7 @@ Partial Module modMain
                     Dim errorGenerated As String = "Exception occurred writing groom mother record"
                     Dim dataFileLabel As String = "Marriage Licenses"
                     Dim dataFieldName As String = String.Empty
-
+                    ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
             End If

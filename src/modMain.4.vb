@@ -268,8 +268,8 @@ Partial Module modMain
             newLicense.RecordedDate = license.RecordedDate
 
             licenselist.Add(newLicense)
-            ' Write failures are caught so one bad license does not stop the run. Parties and
-            ' parents are still built and stored for this row afterwards.
+            ' Write failures are caught and logged so one bad license does not stop the run. Its
+            ' parties and parents are skipped, as there is no license id to link them to.
             Try
                 ConversionStorage.DataController.MarriageLicense.StoreLicenses(licenselist)
             Catch ex As Exception
@@ -291,6 +291,8 @@ Partial Module modMain
                     .Type = "Exception",
                     .NewValue = String.Empty,
                     .OriginalValue = String.Empty}
+                ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
+                Continue Do
             End Try
 
             ' IDENT_CURRENT returns the last identity value generated for MarriageLicenses in any
@@ -744,8 +746,8 @@ Partial Module modMain
             newBride.FelonyLocation = Bride.FelonlyLocation
             newBride.HasFelonyConviction = Bride.HasFelonyConviction
             groomlist.Add(newBride)
-            ' A failed bride store is caught, and the run continues with the identity read and the
-            ' parent rows.
+            ' A failed bride store is caught and logged, and its parent rows are skipped.
+            Dim brideStored As Boolean = True
             Try
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(groomlist)
             Catch ex As Exception
@@ -765,6 +767,8 @@ Partial Module modMain
                     .Type = "Exception",
                     .NewValue = String.Empty,
                     .OriginalValue = String.Empty}
+                ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
+                brideStored = False
             End Try
             ' This must run right after the bride is stored and before the groom. The groom's
             ' store moves the MarriageParties identity, and the bride's parent rows below need the
@@ -804,7 +808,7 @@ Partial Module modMain
             End If
             ' A parent row is written only when a name exists. A missing name skips the row even
             ' when a birth state or residence is present.
-            If Not String.IsNullOrEmpty(BDadName) Then
+            If brideStored AndAlso Not String.IsNullOrEmpty(BDadName) Then
                 strSQL = "INSERT INTO MarriagePartyParents ([PartyID], [FullName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @LastName, @City, @Location, @State, @POB, @Type)"
                 cmdInsert.CommandText = strSQL
                 ' cmdInsert is shared by the identity queries and all four parent inserts.
@@ -843,6 +847,7 @@ Partial Module modMain
                         .Type = "Exception",
                         .NewValue = String.Empty,
                         .OriginalValue = String.Empty}
+                    ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
                 End Try
             End If
             Dim BMomName As String = ""
@@ -867,7 +872,7 @@ Partial Module modMain
                     BMomResidenceId = GlobalMethods.GetStateID(conDest, resState)
                 End If
             End If
-            If Not String.IsNullOrEmpty(BMomName) Then
+            If brideStored AndAlso Not String.IsNullOrEmpty(BMomName) Then
                 strSQL = "INSERT INTO MarriagePartyParents ([PartyID], [FullName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @LastName, @City, @Location, @State, @POB, @Type)"
                 cmdInsert.CommandText = strSQL
                 cmdInsert.Parameters.Clear()
@@ -898,6 +903,7 @@ Partial Module modMain
                         .Type = "Exception",
                         .NewValue = String.Empty,
                         .OriginalValue = String.Empty}
+                    ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
                 End Try
             End If
 
@@ -1321,8 +1327,8 @@ Partial Module modMain
             newGroom.FelonyLocation = Groom.FelonlyLocation
             newGroom.HasFelonyConviction = Groom.HasFelonyConviction
             BrideList.Add(newGroom)
-            ' A failed groom store is caught, and the run continues with the identity read and the
-            ' groom's parents.
+            ' A failed groom store is caught and logged, and its parent rows are skipped.
+            Dim groomStored As Boolean = True
             Try
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(BrideList)
             Catch ex As Exception
@@ -1342,6 +1348,8 @@ Partial Module modMain
                     .Type = "Exception",
                     .NewValue = String.Empty,
                     .OriginalValue = String.Empty}
+                ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
+                groomStored = False
             End Try
             ' This is read after the groom store so the groom's parents attach to the groom's id
             ' and not the bride's.
@@ -1376,7 +1384,7 @@ Partial Module modMain
             End If
             ' Same rule as for the bride: the groom's father row is written only when a name
             ' exists.
-            If Not String.IsNullOrEmpty(aDadName) Then
+            If groomStored AndAlso Not String.IsNullOrEmpty(aDadName) Then
                 strSQL = "INSERT INTO MarriagePartyParents ([PartyID], [FullName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @LastName, @City, @Location, @State, @POB, @Type)"
                 cmdInsert.CommandText = strSQL
                 ' Parameters from the previous insert are cleared before this row's values are
@@ -1409,6 +1417,7 @@ Partial Module modMain
                         .Type = "Exception",
                         .NewValue = String.Empty,
                         .OriginalValue = String.Empty}
+                    ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
                 End Try
             End If
             Dim aMomName As String = ""
@@ -1436,7 +1445,7 @@ Partial Module modMain
                 End If
             End If
             ' The groom's mother row is written only when a name exists.
-            If Not String.IsNullOrEmpty(aMomName) Then
+            If groomStored AndAlso Not String.IsNullOrEmpty(aMomName) Then
                 strSQL = "INSERT INTO MarriagePartyParents ([PartyID], [FullName], [LastName], [City], [Location],[State], [POB], [Type]) VALUES (@PartyID, @FullName, @LastName, @City, @Location, @State, @POB, @Type)"
                 cmdInsert.CommandText = strSQL
                 cmdInsert.Parameters.Clear()
@@ -1467,11 +1476,13 @@ Partial Module modMain
                         .Type = "Exception",
                         .NewValue = String.Empty,
                         .OriginalValue = String.Empty}
+                    ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(logEntry)
                 End Try
             End If
         Loop
-        ' Only the commands are disposed. The two connections are passed in and are not closed
-        ' here.
+        ' The reader and the commands are closed. The two connections are passed in and are not
+        ' closed here.
+        dr.Close()
         cmd.Dispose()
         cmdCount.Dispose()
         cmdInsert.Dispose()

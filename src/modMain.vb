@@ -180,62 +180,64 @@ Partial Module modMain
         adp.Fill(dt)
         drInst = cmdSource.ExecuteReader
 
-        While drInst.Read
-            'assemble a list of dirty fields to pass to the cleaner.  We will also need to pass the field prompt, section name,
-            'and whether it is a string, numeric, or date field and what to do if it is blank.
-            'These should be contained int he screen mapping table.  if a field is not mapped, then no entry passed for the dirty field
-            'once cleaned passed back to process, then converted back to whatever string primitive the dirty value was passed in
+        Try
+            While drInst.Read
+                'assemble a list of dirty fields to pass to the cleaner.  We will also need to pass the field prompt, section name,
+                'and whether it is a string, numeric, or date field and what to do if it is blank.
+                'These should be contained int he screen mapping table.  if a field is not mapped, then no entry passed for the dirty field
+                'once cleaned passed back to process, then converted back to whatever string primitive the dirty value was passed in
 
-            Dim lstDirtyFields As New List(Of DirtyFieldData)
+                Dim lstDirtyFields As New List(Of DirtyFieldData)
 
-            Dim sDocTypeName As String
-            Dim sDocTypeCode As String
+                Dim sDocTypeName As String
+                Dim sDocTypeCode As String
 
-            sDocTypeName = GlobalMethods.getDataField(drInst, instrumentNameField)
+                sDocTypeName = GlobalMethods.getDataField(drInst, instrumentNameField)
 
-            ' Rows with an empty name are skipped entirely, even when a code is present.
-            If Not String.IsNullOrEmpty(sDocTypeName) Then
-                lstDirtyFields.Add(GlobalMethods.getDirtyField(ConvertedDataType.String, DocumentTextCleaner.Field.InstrumentName, sDocTypeName))
-                sDocTypeCode = GlobalMethods.getDataField(drInst, instrumentCodeField)
+                ' Rows with an empty name are skipped entirely, even when a code is present.
+                If Not String.IsNullOrEmpty(sDocTypeName) Then
+                    lstDirtyFields.Add(GlobalMethods.getDirtyField(ConvertedDataType.String, DocumentTextCleaner.Field.InstrumentName, sDocTypeName))
+                    sDocTypeCode = GlobalMethods.getDataField(drInst, instrumentCodeField)
 
-                lstDirtyFields.Add(GlobalMethods.getDirtyField(ConvertedDataType.String, DocumentTextCleaner.Field.InstrumentCode, sDocTypeCode))
+                    lstDirtyFields.Add(GlobalMethods.getDirtyField(ConvertedDataType.String, DocumentTextCleaner.Field.InstrumentCode, sDocTypeCode))
 
-                Dim cleanInst As CleanedUpInstrument = InstrumentTextCleaner.Clean(lstDirtyFields)
+                    Dim cleanInst As CleanedUpInstrument = InstrumentTextCleaner.Clean(lstDirtyFields)
 
 
-                'check for duplicate instruments in the table before attempting to import
-                sql = "SELECT InstrumentID FROM instruments where name = @name"
-                cmdDest.CommandText = sql
-                cmdDest.Parameters.Clear()
-                ' Keeps the parameter value from being Nothing, which ADO.NET treats as a
-                ' parameter that was not supplied.
-                cmdDest.Parameters.AddWithValue("@name", If(cleanInst.InstName, String.Empty))
-                ' ExecuteScalar returns Nothing when no row matches. Appending "" and applying Val
-                ' turns that into 0, so only a found ID above 0 counts as a duplicate.
-                Dim intInstCount As Integer = Val(cmdDest.ExecuteScalar & "")
-                If intInstCount > 0 Then
-                    Call ConversionLogWriter.LogError(0, String.Empty, GlobalMethods.ConversionSections.Instruments,
-                                                      "Duplicate Instrument: " & cleanInst.InstName & " (" & cleanInst.InstCode & ")", Nothing, "Exception")
-                Else
+                    'check for duplicate instruments in the table before attempting to import
+                    sql = "SELECT InstrumentID FROM instruments where name = @name"
+                    cmdDest.CommandText = sql
+                    cmdDest.Parameters.Clear()
+                    ' Keeps the parameter value from being Nothing, which ADO.NET treats as a
+                    ' parameter that was not supplied.
+                    cmdDest.Parameters.AddWithValue("@name", If(cleanInst.InstName, String.Empty))
+                    ' ExecuteScalar returns Nothing when no row matches. Appending "" and applying Val
+                    ' turns that into 0, so only a found ID above 0 counts as a duplicate.
+                    Dim intInstCount As Integer = Val(cmdDest.ExecuteScalar & "")
+                    If intInstCount > 0 Then
+                        Call ConversionLogWriter.LogError(0, String.Empty, GlobalMethods.ConversionSections.Instruments,
+                                                          "Duplicate Instrument: " & cleanInst.InstName & " (" & cleanInst.InstCode & ")", Nothing, "Exception")
+                    Else
 
-                    Dim instToImport As New ConversionStorage.Domain.Instrument
+                        Dim instToImport As New ConversionStorage.Domain.Instrument
 
-                    instToImport.Name = cleanInst.InstName
-                    instToImport.Code = cleanInst.InstCode
-                    instToImport.BookTypeID = 0
-                    instToImport.FeeStructureID = intFeeStructureID
-                    instToImport.Party1 = String.Empty
-                    instToImport.Party2 = String.Empty
+                        instToImport.Name = cleanInst.InstName
+                        instToImport.Code = cleanInst.InstCode
+                        instToImport.BookTypeID = 0
+                        instToImport.FeeStructureID = intFeeStructureID
+                        instToImport.Party1 = String.Empty
+                        instToImport.Party2 = String.Empty
 
-                    GlobalMethods.InsertIntsrument(instToImport)
+                        GlobalMethods.InsertIntsrument(instToImport)
+                    End If
                 End If
-            End If
 
-        End While
-
-        drInst.Close()
-        cmdSource.Dispose()
-        cmdDest.Dispose()
+            End While
+        Finally
+            drInst.Close()
+            cmdSource.Dispose()
+            cmdDest.Dispose()
+        End Try
 
 
     End Sub
@@ -283,22 +285,24 @@ Partial Module modMain
         drDocs = cmdSource.ExecuteReader
 
 
-        currentRowCount = 0
-        Do While drDocs.Read()
+        Try
+            currentRowCount = 0
+            Do While drDocs.Read()
 
-            ' The counter is zero-based and raised after the call, so the first status shows 0 of
-            ' the total.
-            ProcessDocumentRecords(drDocs, conDest, cmdDest, currentRowCount, rowCount)
-            ' Lets the form process pending messages between rows.
-            Application.DoEvents()
-            currentRowCount += 1
+                ' The counter is zero-based and raised after the call, so the first status shows 0 of
+                ' the total.
+                ProcessDocumentRecords(drDocs, conDest, cmdDest, currentRowCount, rowCount)
+                ' Lets the form process pending messages between rows.
+                Application.DoEvents()
+                currentRowCount += 1
 
-        Loop
+            Loop
+        Finally
+            drDocs.Close()
 
-        drDocs.Close()
-
-        cmdSource.Dispose()
-        cmdDest.Dispose()
+            cmdSource.Dispose()
+            cmdDest.Dispose()
+        End Try
 
     End Sub
 
@@ -320,7 +324,7 @@ Partial Module modMain
         'there is no receipt matching for data 
 
         'Get the fee out of the document
-        Dim intTotalFees As Integer = ParseFeeFields(dr)
+        Dim intTotalFees As Decimal = ParseFeeFields(dr)
 
         ' The receipt is written before the document so its ID can be set on cleanDoc and stored
         ' with the document. With zero fees the ID is 0 and no receipt row exists.
@@ -651,7 +655,7 @@ Partial Module modMain
     ''' <summary>
     ''' Adds the cash and charge filing fees, with blank fields counting as 0.
     ''' </summary>
-    Public Function ParseFeeFields(ByVal dr As OdbcDataReader) As Integer
+    Public Function ParseFeeFields(ByVal dr As OdbcDataReader) As Decimal
         Dim sTotalFees As String
         Dim curTotalFees As Decimal = 0.0
 
@@ -665,9 +669,8 @@ Partial Module modMain
             curTotalFees += Val(sTotalFees)
         End If
 
-        ' The Decimal total is converted to Integer on return, which rounds half to even, so cash
-        ' 10.50 plus charge 2.00 returns 12 and the cents never reach the receipt or the
-        ' transactions.
+        ' The total keeps its cents, so cash 10.50 plus charge 2.00 returns 12.50 for the receipt
+        ' and the transactions.
         Return curTotalFees
 
     End Function
@@ -676,7 +679,7 @@ Partial Module modMain
     ''' <summary>
     ''' Stores a receipt only when totalFees is above 0 and returns its ID, otherwise 0.
     ''' </summary>
-    Public Function WriteReceipt(cmdDest As SqlCommand, totalFees As Integer, recordingDate As Date, receiptCount As Integer) As Integer
+    Public Function WriteReceipt(cmdDest As SqlCommand, totalFees As Decimal, recordingDate As Date, receiptCount As Integer) As Integer
         'inserts a receipt into the destination receipt table
 
         Dim intNewReceiptID As Integer
@@ -752,19 +755,21 @@ Partial Module modMain
 
         drParties = cmdSource.ExecuteReader
 
-        currentRowCount = 0
-        Do While drParties.Read()
+        Try
+            currentRowCount = 0
+            Do While drParties.Read()
 
-            ProcessPartyRecords(drParties, conDest, currentRowCount, rowCount)
-            Application.DoEvents()
-            currentRowCount += 1
+                ProcessPartyRecords(drParties, conDest, currentRowCount, rowCount)
+                Application.DoEvents()
+                currentRowCount += 1
 
-        Loop
+            Loop
+        Finally
+            drParties.Close()
 
-        drParties.Close()
-
-        cmdSource.Dispose()
-        cmdDest.Dispose()
+            cmdSource.Dispose()
+            cmdDest.Dispose()
+        End Try
 
 
     End Sub
@@ -902,43 +907,47 @@ Partial Module modMain
         adp.Fill(dt)
 
         drImages = cmdSource.ExecuteReader
-        currentRowCount = 0
-        Do While drImages.Read()
-            Dim docNum As String = GetDataField(drImages, sImageDocumentNumField)
-            Dim docID As Integer = GetDocID(conDest, docNum)
+        Try
+            currentRowCount = 0
+            Do While drImages.Read()
+                Dim docNum As String = GetDataField(drImages, sImageDocumentNumField)
+                Dim docID As Integer = GetDocID(conDest, docNum)
 
-            If docID > 0 Then
-                UpdateStatus("Converting images for doc " & docNum, currentRowCount, dt.Rows.Count, False)
-                Dim recordDate As Date? = GetRecordDate(conDest, docID)
-                For page = 1 To imageFields.Length
-                    If dt.Columns.Contains(imageFields(page - 1)) Then
-                        Dim sImage As String = GetDataField(drImages, imageFields(page - 1))
-                        If Not String.IsNullOrEmpty(sImage) Then
-                            If Not Path.IsPathRooted(sImage) Then
-                                sImage = sImageRoot & "\" & sImage
+                If docID > 0 Then
+                    UpdateStatus("Converting images for doc " & docNum, currentRowCount, dt.Rows.Count, False)
+                    ' A document without a record date is filed under 1/1/1900, the date documents
+                    ' get when theirs is missing.
+                    Dim recordDate As Date = If(GetRecordDate(conDest, docID), DateValue("1/1/1900"))
+                    For page = 1 To imageFields.Length
+                        If dt.Columns.Contains(imageFields(page - 1)) Then
+                            Dim sImage As String = GetDataField(drImages, imageFields(page - 1))
+                            If Not String.IsNullOrEmpty(sImage) Then
+                                If Not Path.IsPathRooted(sImage) Then
+                                    sImage = sImageRoot & "\" & sImage
+                                End If
+                                ' The index may name a file that was filed in another folder.
+                                If frmMain.chkSearch.Checked AndAlso Not File.Exists(sImage) Then
+                                    Dim found = Directory.GetFiles(sImageRoot, sImage.Substring(sImage.LastIndexOfAny({"\"c, "/"c}) + 1), SearchOption.AllDirectories)
+                                    If found.Length > 0 Then sImage = found(0)
+                                End If
+                                Dim validator As New ImageTextValidator
+                                validator.setAndMoveImage(docID, docNum, page, sImageRoot, sDeptName, recordDate, sImage)
+                                InsertImage(docNum, conDest, validator.Validate)
                             End If
-                            ' The index may name a file that was filed in another folder.
-                            If frmMain.chkSearch.Checked AndAlso Not File.Exists(sImage) Then
-                                Dim found = Directory.GetFiles(sImageRoot, sImage.Substring(sImage.LastIndexOfAny({"\"c, "/"c}) + 1), SearchOption.AllDirectories)
-                                If found.Length > 0 Then sImage = found(0)
-                            End If
-                            Dim validator As New ImageTextValidator
-                            validator.setAndMoveImage(docID, docNum, page, sImageRoot, sDeptName, recordDate, sImage)
-                            InsertImage(docNum, conDest, validator.Validate)
                         End If
-                    End If
-                Next
-            Else
-                Dim sError As String = "No document found for " & docNum
-                frmMain.WriteLogEntry(sError)
-                ConversionLogWriter.LogError(docID, docNum, ConversionSections.Images, sError, Nothing, "Parent record not found")
-            End If
-            Application.DoEvents()
-            currentRowCount += 1
-        Loop
-
-        drImages.Close()
-        cmdSource.Dispose()
+                    Next
+                Else
+                    Dim sError As String = "No document found for " & docNum
+                    frmMain.WriteLogEntry(sError)
+                    ConversionLogWriter.LogError(docID, docNum, ConversionSections.Images, sError, Nothing, "Parent record not found")
+                End If
+                Application.DoEvents()
+                currentRowCount += 1
+            Loop
+        Finally
+            drImages.Close()
+            cmdSource.Dispose()
+        End Try
     End Sub
 
 End Module

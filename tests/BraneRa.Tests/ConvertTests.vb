@@ -69,12 +69,12 @@ Public Class ConvertTests
              Dim form = MainForm()
              Dim db = form.txtDestDatabase.Text
              Execute(db, "INSERT INTO Instruments (Name, Code) VALUES ('DEED', 'D')")
-             RunConvert(form, Source("INS_2_NO=A1|INS_FIDATE=01/05/2024|INS_FITIME=09:30:00|INS_AB_CD=D|INS_RECCASH=10|INS_RECCHRG=5|INS_AC_BOOK=12|INS_AD_PAGE=34",
+             RunConvert(form, Source("INS_2_NO=A1|INS_FIDATE=01/05/2024|INS_FITIME=09:30:00|INS_AB_CD=D|INS_RECCASH=10.50|INS_RECCHRG=5|INS_AC_BOOK=12|INS_AD_PAGE=34",
                                      "INS_2_NO=A2|INS_VOID=1|INS_AB_CD=Z"), form.chkDocs)
              Assert.Equal({"A1/" & New Date(2024, 1, 5, 9, 30, 0).ToString() & "/1", "A2V/" & New Date(1900, 1, 1).ToString() & "/0"}, Rows(db, "SELECT DocNumber, RecordDateTime, ReceiptID FROM Documents ORDER BY DocID"))
-             Assert.Equal({"CO000001/15.0000"}, Rows(db, "SELECT ReceiptNumber, Amount FROM Receipts"))
-             Assert.Equal({"1/1/1/15.0000"}, Rows(db, "SELECT ReceiptID, DocID, InstrumentID, ChargeTotal FROM ReceiptItems"))
-             Assert.Equal({"1/1/-15.0000/Charge", "0/1/15.0000/Cash"}, Rows(db, "SELECT AccountID, ReceiptItemID, Amount, PaymentType FROM Transactions ORDER BY TransactionID"))
+             Assert.Equal({"CO000001/15.5000"}, Rows(db, "SELECT ReceiptNumber, Amount FROM Receipts"))
+             Assert.Equal({"1/1/1/15.5000"}, Rows(db, "SELECT ReceiptID, DocID, InstrumentID, ChargeTotal FROM ReceiptItems"))
+             Assert.Equal({"1/1/-15.5000/Charge", "0/1/15.5000/Cash"}, Rows(db, "SELECT AccountID, ReceiptItemID, Amount, PaymentType FROM Transactions ORDER BY TransactionID"))
              Assert.Equal({"1/Converted", "1/Created", "2/Converted", "2/Created"}, Rows(db, "SELECT ItemID, Title FROM EventLogs ORDER BY EventLogID"))
              Assert.Equal({"1/1/12/34", "2/0//"}, Rows(db, "SELECT DocID, InstrumentID, Book, Page FROM DocInstruments ORDER BY DocID"))
              Assert.Equal({"2/A2V/This document does not have a valid Instrument:  (Z)"}, Rows(db, "SELECT DocID, DocNumber, InnerException FROM ConversionLog"))
@@ -172,6 +172,22 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
+    Sub QueuedLogEntriesAreStoredUnderTheWritersSection()
+        Dim db = NewDatabase()
+        Execute(db, "CREATE TABLE ConversionLog ([LogId] int IDENTITY(1,1) NOT NULL, [DocNumber] varchar(50), [ConversionSection] varchar(50), [Type] varchar(50), [EventTime] datetime, " &
+                "[Comment] varchar(255), [OriginalValue] varchar(MAX), [NewValue] varchar(MAX), [Exception] varchar(MAX), [InnerException] varchar(MAX), [DocID] int)")
+        ConversionStorage.DataController.CreateConnectionString(ServerName, db)
+        Dim writer As New BraneRa.ConversionLogWriter(BraneRa.GlobalMethods.ConversionSections.Legals)
+        writer.LogError(0, "A1", "no lot", "Warning")
+        writer.LogError(0, "A1", "bad block", "Exception", "Input string was not in a correct format.")
+        writer.LogError(3, "A1", "cut", "LOT 1  BLOCK 2", "LOT 1 BLOCK 2", "Truncation")
+        Assert.Equal(0L, Scalar(db, "SELECT COUNT(*) FROM ConversionLog"))
+        writer.WriteErrors(7)
+        Assert.Equal({"7/Legals/no lot/Warning///", "7/Legals/bad block/Exception/Input string was not in a correct format.//", "3/Legals/cut/Truncation//LOT 1  BLOCK 2/LOT 1 BLOCK 2"},
+                     Rows(db, "SELECT DocID, ConversionSection, InnerException, Type, Exception, OriginalValue, NewValue FROM ConversionLog ORDER BY LogId"))
+    End Sub
+
+    <Fact>
     Sub ImagesArePlacedByDepartmentAndRecordDate()
         OnUi(Sub()
              Dim form = MainForm()
@@ -217,14 +233,27 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
-    Sub AFolderWithoutTheDocumentFileEndsTheRun()
+    Sub AFolderWithoutTheDocumentFileEndsTheRunWithTheLogClosedAndTheFormEnabled()
         OnUi(Sub()
              Dim form = MainForm()
-             Try
-                 Assert.Throws(Of Odbc.OdbcException)(Sub() RunConvert(form, NewFolder(), form.chkDocs))
-             Finally
-                 OnUi(Sub() form.SetFormState(True))
-             End Try
+             Assert.Throws(Of Odbc.OdbcException)(Sub() RunConvert(form, NewFolder(), form.chkDocs))
+             Assert.EndsWith("Converting documents..." & Environment.NewLine, LogText(form))
+             Assert.True(form.btnConvert.Enabled)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub ImagesOfADocumentWithoutARecordDateAreStored()
+        OnUi(Sub()
+             Dim form = MainForm()
+             Dim db = form.txtDestDatabase.Text
+             Execute(db, "INSERT INTO Documents (DocNumber) VALUES ('A1')")
+             Dim folder = Source()
+             WriteFile(Path.Combine(folder, "index.txt"), {"Document#", "Image location 1"}, {"Document#=A1|Image location 1=gone.tif"})
+             form.txtDataFile.Text = "index.txt"
+             form.txtSrcImages.Text = NewFolder()
+             RunConvert(form, folder, form.chkImages)
+             Assert.Equal({"1/A1-0001.tif"}, Rows(db, "SELECT DocID, FileName FROM Images"))
              End Sub)
     End Sub
 End Class

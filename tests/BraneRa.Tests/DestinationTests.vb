@@ -76,6 +76,33 @@ Public Class DestinationTests
     End Sub
 
     <Fact>
+    Sub BalancingReportCountsDocumentsWithoutARecordDate()
+        OnUi(Sub()
+             Dim form = MainForm()
+             Dim db = form.txtDestDatabase.Text
+             Dim last = New Date(2024, 6, 7, 14, 5, 6)
+             Execute(db, "INSERT INTO Documents (DocNumber) VALUES ('A1')")
+             Execute(db, "INSERT INTO Documents (DocNumber, RecordDateTime) VALUES ('A2', @0)", last)
+             Assert.Equal("|Report Written", MessageOf(Sub() form.BalancingReportToolStripMenuItem.PerformClick()))
+             Dim report = File.ReadAllLines(Path.Combine(form.txtLog.Text, "BalancingReport.txt"))
+             Assert.Contains("Last Recorded document date and time:  " & last.ToShortDateString & " " & last.ToLongTimeString, report)
+             Assert.Contains("           1", report)
+             Assert.Contains("2024           1", report)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Sub AFailedReportClosesItsFileAndResetsTheCursor()
+        OnUi(Sub()
+             Dim form = MainForm()
+             Execute(form.txtDestDatabase.Text, "DROP TABLE Cities")
+             Assert.ThrowsAny(Of SqlClient.SqlException)(Sub() form.BalancingReportToolStripMenuItem.PerformClick())
+             Assert.Equal(Cursors.Default, form.Cursor)
+             Assert.Contains("Total Legals: 0", File.ReadAllLines(Path.Combine(form.txtLog.Text, "BalancingReport.txt")))
+             End Sub)
+    End Sub
+
+    <Fact>
     Sub DocCountReportListsEachInstrumentCode()
         OnUi(Sub()
              Dim form = MainForm()
