@@ -26,5 +26,5 @@ Public Class CleanedUpMarriageParty
     Public Property AltMiddleName As String
     Public Property AltLastName As String
     Public Property HasFelonyConviction As Boolean
-    Public Property FelonlyLocation As String
+    Public Property FelonyLocation As String
 End Class

@@ -5,7 +5,7 @@
 Public Class DirtyFieldData
 
     Private _fieldName As String
-    Private _datatType As ConvertedDataType
+    Private _dataType As ConvertedDataType
 
     Private _values As New List(Of String)
 
@@ -29,10 +29,10 @@ Public Class DirtyFieldData
 
     Public Property DataType() As ConvertedDataType
         Get
-            Return _datatType
+            Return _dataType
         End Get
         Set(ByVal value As ConvertedDataType)
-            _datatType = value
+            _dataType = value
         End Set
     End Property
 

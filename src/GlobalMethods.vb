@@ -151,14 +151,14 @@ Public Module GlobalMethods
         cmd.Dispose()
     End Function
 
-    Function GetMarrigePartyID(ByVal con As SqlConnection, ByVal lic As Integer, ByVal type As Integer) As Integer
+    Function GetMarriagePartyID(ByVal con As SqlConnection, ByVal lic As Integer, ByVal type As Integer) As Integer
         Dim cmd As New SqlCommand
         cmd.Connection = con
         ' Type separates the two parties of a license, 1 and 2, as counted in the marriage license
         ' balance report.
         Dim sSql = "SELECT PartyID FROM MarriageParties WHERE LicenseId = " & lic & " AND Type = " & type
         cmd.CommandText = sSql
-        GetMarrigePartyID = Val(cmd.ExecuteScalar & "")
+        GetMarriagePartyID = Val(cmd.ExecuteScalar & "")
         cmd.Dispose()
     End Function
 
@@ -237,18 +237,18 @@ Public Module GlobalMethods
         cmd.Dispose()
     End Function
 
-    Function GetMarrigeLicInstrument(ByVal con As SqlConnection) As Integer
+    Function GetMarriageLicInstrument(ByVal con As SqlConnection) As Integer
         Dim cmd As New SqlCommand
         cmd.Connection = con
         Dim sSql = "SELECT InstrumentID FROM Instruments WHERE Name = 'MAR LIC'"
         cmd.CommandText = sSql
-        GetMarrigeLicInstrument = Val(cmd.ExecuteScalar & "")
-        If GetMarrigeLicInstrument = 0 Then
+        GetMarriageLicInstrument = Val(cmd.ExecuteScalar & "")
+        If GetMarriageLicInstrument = 0 Then
             ' Fallback when no instrument is named exactly 'MAR LIC'. With several names starting
             ' MARR and no ORDER BY, whichever row the server returns first is used.
             sSql = "SELECT InstrumentID FROM Instruments WHERE Name LIKE 'MARR%'"
             cmd.CommandText = sSql
-            GetMarrigeLicInstrument = Val(cmd.ExecuteScalar & String.Empty)
+            GetMarriageLicInstrument = Val(cmd.ExecuteScalar & String.Empty)
         End If
 
         cmd.Dispose()
@@ -1412,7 +1412,7 @@ Public Module GlobalMethods
     ''' These Insert helpers log failures through ConversionLogWriter and return normally, so the
     ''' conversion carries on with the next record.
     ''' </summary>
-    Public Sub InsertIntsrument(instrument As Instrument)
+    Public Sub InsertInstrument(instrument As Instrument)
         Try
             ConversionStorage.DataController.Instruments.StoreInstrument(instrument)
         Catch ex As Exception
@@ -1436,13 +1436,13 @@ Public Module GlobalMethods
 
     Public Sub InsertReceiptItem(receiptID As Integer, iDocID As Integer, iInstID As Integer, totalFees As Decimal, docNum As String)
         Try
-            Dim recieptItem As New ReceiptItem With {
+            Dim newReceiptItem As New ReceiptItem With {
                     .ReceiptID = receiptID,
                     .DocID = iDocID,
                     .InstrumentID = iInstID,
                     .ChargeTotal = totalFees
             }
-            ConversionStorage.DataController.receiptitem.StoreReceiptItem(recieptItem)
+            ConversionStorage.DataController.receiptitem.StoreReceiptItem(newReceiptItem)
         Catch ex As Exception
             ConversionLogWriter.LogError(iDocID, docNum, ConversionSections.Documents, "Exception occurred writing the ReceiptItem for document: " & docNum, ex, "Exception")
         End Try

@@ -7,7 +7,7 @@ Imports ConversionStorage
 Public Class InstrumentTextCleaner
 
     Public Shared Function Clean(ByVal dirtyFields As List(Of DirtyFieldData)) As CleanedUpInstrument
-        Dim CleanCustomer As New CleanedUpInstrument
+        Dim CleanedInstrument As New CleanedUpInstrument
         Dim CleanInstrument As String
         Dim CleanInstrumentCode As String
 
@@ -28,7 +28,7 @@ Public Class InstrumentTextCleaner
                     If CleanInstrument.Length > 50 Then
                         CleanInstrument = CleanInstrument.Substring(0, 50)
                     End If
-                    CleanCustomer.InstName = CleanInstrument
+                    CleanedInstrument.InstName = CleanInstrument
 
                 Case DocumentTextCleaner.Field.InstrumentCode
                     CleanInstrumentCode = dirtyField.SingleValue
@@ -38,11 +38,11 @@ Public Class InstrumentTextCleaner
                         frmMain.WriteLogEntry("Truncating instrument code " + CleanInstrumentCode)
                         CleanInstrumentCode = CleanInstrumentCode.Substring(0, 15)
                     End If
-                    CleanCustomer.InstCode = CleanInstrumentCode
+                    CleanedInstrument.InstCode = CleanInstrumentCode
             End Select
         Next
 
-        Return CleanCustomer
+        Return CleanedInstrument
     End Function
 
 End Class

@@ -161,7 +161,7 @@ Public Class MarriagePartyTextCleaner
 					End If
 				Case DocumentTextCleaner.Field.FelonyLocation
 					strData = field.SingleValue
-					cleanParty.FelonlyLocation = strData
+					cleanParty.FelonyLocation = strData
 				Case DocumentTextCleaner.Field.FatherName
 
 				Case DocumentTextCleaner.Field.FatherPOB

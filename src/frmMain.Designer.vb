@@ -58,13 +58,13 @@ Partial Class frmMain
         Me.grpAreas = New System.Windows.Forms.GroupBox()
         Me.chkImages = New System.Windows.Forms.CheckBox()
         Me.chkML = New System.Windows.Forms.CheckBox()
-        Me.chkParcel = New System.Windows.Forms.CheckBox()
+        Me.chkERText = New System.Windows.Forms.CheckBox()
         Me.chkRelated = New System.Windows.Forms.CheckBox()
-        Me.chkPartyAddress = New System.Windows.Forms.CheckBox()
+        Me.chkRedactions = New System.Windows.Forms.CheckBox()
         Me.chkNames = New System.Windows.Forms.CheckBox()
         Me.chkLegal = New System.Windows.Forms.CheckBox()
         Me.chkDocs = New System.Windows.Forms.CheckBox()
-        Me.chkCust = New System.Windows.Forms.CheckBox()
+        Me.chkMapData = New System.Windows.Forms.CheckBox()
         Me.chkSubdiv = New System.Windows.Forms.CheckBox()
         Me.chkInst = New System.Windows.Forms.CheckBox()
         Me.lblStatus = New System.Windows.Forms.Label()
@@ -413,13 +413,13 @@ Partial Class frmMain
         '
         Me.grpAreas.Controls.Add(Me.chkImages)
         Me.grpAreas.Controls.Add(Me.chkML)
-        Me.grpAreas.Controls.Add(Me.chkParcel)
+        Me.grpAreas.Controls.Add(Me.chkERText)
         Me.grpAreas.Controls.Add(Me.chkRelated)
-        Me.grpAreas.Controls.Add(Me.chkPartyAddress)
+        Me.grpAreas.Controls.Add(Me.chkRedactions)
         Me.grpAreas.Controls.Add(Me.chkNames)
         Me.grpAreas.Controls.Add(Me.chkLegal)
         Me.grpAreas.Controls.Add(Me.chkDocs)
-        Me.grpAreas.Controls.Add(Me.chkCust)
+        Me.grpAreas.Controls.Add(Me.chkMapData)
         Me.grpAreas.Controls.Add(Me.chkSubdiv)
         Me.grpAreas.Controls.Add(Me.chkInst)
         Me.grpAreas.Location = New System.Drawing.Point(16, 314)
@@ -450,16 +450,16 @@ Partial Class frmMain
         Me.chkML.Text = "Marriage Licenses"
         Me.chkML.UseVisualStyleBackColor = True
         '
-        'chkParcel
+        'chkERText
         '
-        Me.chkParcel.AutoSize = True
-        Me.chkParcel.Enabled = False
-        Me.chkParcel.Location = New System.Drawing.Point(410, 29)
-        Me.chkParcel.Name = "chkParcel"
-        Me.chkParcel.Size = New System.Drawing.Size(65, 17)
-        Me.chkParcel.TabIndex = 8
-        Me.chkParcel.Text = "ER Text"
-        Me.chkParcel.UseVisualStyleBackColor = True
+        Me.chkERText.AutoSize = True
+        Me.chkERText.Enabled = False
+        Me.chkERText.Location = New System.Drawing.Point(410, 29)
+        Me.chkERText.Name = "chkERText"
+        Me.chkERText.Size = New System.Drawing.Size(65, 17)
+        Me.chkERText.TabIndex = 8
+        Me.chkERText.Text = "ER Text"
+        Me.chkERText.UseVisualStyleBackColor = True
         '
         'chkRelated
         '
@@ -471,16 +471,16 @@ Partial Class frmMain
         Me.chkRelated.Text = "Related Docs"
         Me.chkRelated.UseVisualStyleBackColor = True
         '
-        'chkPartyAddress
+        'chkRedactions
         '
-        Me.chkPartyAddress.AutoSize = True
-        Me.chkPartyAddress.Enabled = False
-        Me.chkPartyAddress.Location = New System.Drawing.Point(410, 52)
-        Me.chkPartyAddress.Name = "chkPartyAddress"
-        Me.chkPartyAddress.Size = New System.Drawing.Size(80, 17)
-        Me.chkPartyAddress.TabIndex = 6
-        Me.chkPartyAddress.Text = "Redactions"
-        Me.chkPartyAddress.UseVisualStyleBackColor = True
+        Me.chkRedactions.AutoSize = True
+        Me.chkRedactions.Enabled = False
+        Me.chkRedactions.Location = New System.Drawing.Point(410, 52)
+        Me.chkRedactions.Name = "chkRedactions"
+        Me.chkRedactions.Size = New System.Drawing.Size(80, 17)
+        Me.chkRedactions.TabIndex = 6
+        Me.chkRedactions.Text = "Redactions"
+        Me.chkRedactions.UseVisualStyleBackColor = True
         '
         'chkNames
         '
@@ -512,16 +512,16 @@ Partial Class frmMain
         Me.chkDocs.Text = "Documents"
         Me.chkDocs.UseVisualStyleBackColor = True
         '
-        'chkCust
+        'chkMapData
         '
-        Me.chkCust.AutoSize = True
-        Me.chkCust.Enabled = False
-        Me.chkCust.Location = New System.Drawing.Point(261, 29)
-        Me.chkCust.Name = "chkCust"
-        Me.chkCust.Size = New System.Drawing.Size(73, 17)
-        Me.chkCust.TabIndex = 2
-        Me.chkCust.Text = "Map Data"
-        Me.chkCust.UseVisualStyleBackColor = True
+        Me.chkMapData.AutoSize = True
+        Me.chkMapData.Enabled = False
+        Me.chkMapData.Location = New System.Drawing.Point(261, 29)
+        Me.chkMapData.Name = "chkMapData"
+        Me.chkMapData.Size = New System.Drawing.Size(73, 17)
+        Me.chkMapData.TabIndex = 2
+        Me.chkMapData.Text = "Map Data"
+        Me.chkMapData.UseVisualStyleBackColor = True
         '
         'chkSubdiv
         '
@@ -870,13 +870,13 @@ Partial Class frmMain
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents linkSaveSettings As System.Windows.Forms.LinkLabel
     Friend WithEvents grpAreas As System.Windows.Forms.GroupBox
-    Friend WithEvents chkParcel As System.Windows.Forms.CheckBox
+    Friend WithEvents chkERText As System.Windows.Forms.CheckBox
     Friend WithEvents chkRelated As System.Windows.Forms.CheckBox
-    Friend WithEvents chkPartyAddress As System.Windows.Forms.CheckBox
+    Friend WithEvents chkRedactions As System.Windows.Forms.CheckBox
     Friend WithEvents chkNames As System.Windows.Forms.CheckBox
     Friend WithEvents chkLegal As System.Windows.Forms.CheckBox
     Friend WithEvents chkDocs As System.Windows.Forms.CheckBox
-    Friend WithEvents chkCust As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMapData As System.Windows.Forms.CheckBox
     Friend WithEvents chkSubdiv As System.Windows.Forms.CheckBox
     Friend WithEvents chkInst As System.Windows.Forms.CheckBox
     Friend WithEvents lblStatus As System.Windows.Forms.Label

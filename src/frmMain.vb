@@ -279,7 +279,7 @@ Public Class frmMain
             If (chkSubdiv.Checked) Then
                 ' do we have any subdivisions to convert?
                 WriteLogEntry("Converting subdivisions...")
-                ' The designer creates chkSubdiv, chkCust, chkPartyAddress, chkParcel and chkML
+                ' The designer creates chkSubdiv, chkMapData, chkRedactions, chkERText and chkML
                 ' disabled. These throwing branches are reached only if one of those boxes gets
                 ' enabled.
                 Throw New NotImplementedException("City/Subdivisions processor is not set up yet!")
@@ -299,14 +299,12 @@ Public Class frmMain
                 WriteLogEntry("Converting parties...")
                 ConvertParties(conn, sqlConn)
             End If
-            If (chkCust.Checked) Then
+            If (chkMapData.Checked) Then
                 ' convert map data
                 WriteLogEntry("Converting Map Data...")
                 Throw New NotImplementedException("Map Data processor is not set up yet!")
             End If
-            ' chkPartyAddress is the box captioned "Redactions". Likewise chkCust is "Map Data" and
-            ' chkParcel is "ER Text", so these control names do not match the sections they pick.
-            If (chkPartyAddress.Checked) Then
+            If (chkRedactions.Checked) Then
                 ' convert redactions
                 WriteLogEntry("Converting Redactions...")
                 Throw New NotImplementedException("Redactions processor is not set up yet!")
@@ -316,7 +314,7 @@ Public Class frmMain
                 WriteLogEntry("Converting related docs...")
                 ConvertRelatedDocs(conn, sqlConn)
             End If
-            If (chkParcel.Checked) Then
+            If (chkERText.Checked) Then
                 ' convert ER text
                 WriteLogEntry("Converting ER Text...")
                 Throw New NotImplementedException("ER Text processor is not set up yet!")
@@ -372,7 +370,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(sender As Object, e As EventArgs) Handles radCopySkip.CheckedChanged
+    Private Sub radCopySkip_CheckedChanged(sender As Object, e As EventArgs) Handles radCopySkip.CheckedChanged
     End Sub
 
     ''' <summary>
@@ -510,7 +508,7 @@ Public Class frmMain
     End Sub
 
     Private Sub CheckSourceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckSourceToolStripMenuItem.Click
-        Dim error2 As Boolean
+        Dim connectFailed As Boolean
         Dim conn As System.Data.OleDb.OleDbConnection
         Dim connString As String
 
@@ -528,9 +526,9 @@ Public Class frmMain
             conn.Open()
             conn.Close()
         Catch ex As Exception
-            error2 = True
+            connectFailed = True
         End Try
-        If (error2) Then
+        If (connectFailed) Then
             MessageBox.Show("Could not connect to database", "Database or server not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             MessageBox.Show("Successfully connected to database", "Connection successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -539,7 +537,7 @@ Public Class frmMain
     End Sub
 
     Private Sub CheckDestinationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckDestinationToolStripMenuItem.Click
-        Dim error2 As Boolean
+        Dim connectFailed As Boolean
         Dim conn As System.Data.SqlClient.SqlConnection
         Dim connString As String
         Dim server As String = txtDestSql.Text
@@ -554,9 +552,9 @@ Public Class frmMain
             conn.Open()
             conn.Close()
         Catch ex As Exception
-            error2 = True
+            connectFailed = True
         End Try
-        If (error2) Then
+        If (connectFailed) Then
             MessageBox.Show("Could not connect to database", "Database or server not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             MessageBox.Show("Successfully connected to database", "Connection successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -594,7 +592,7 @@ Public Class frmMain
     End Sub
 
     Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CheckSourceToolStripMenuItem1.Click
-        Dim error2 As Boolean
+        Dim connectFailed As Boolean
         Dim conn As System.Data.OleDb.OleDbConnection
         Dim connString As String
         Dim server As String = txtSrcServer.Text
@@ -611,9 +609,9 @@ Public Class frmMain
             conn.Open()
             conn.Close()
         Catch ex As Exception
-            error2 = True
+            connectFailed = True
         End Try
-        If (error2) Then
+        If (connectFailed) Then
             MessageBox.Show("Could not connect to database", "Database or server not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             MessageBox.Show("Successfully connected to database", "Connection successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -621,7 +619,7 @@ Public Class frmMain
     End Sub
 
     Private Sub CheckDestinationToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CheckDestinationToolStripMenuItem1.Click
-        Dim error2 As Boolean
+        Dim connectFailed As Boolean
         Dim conn As System.Data.SqlClient.SqlConnection
         Dim connString As String
         Dim server As String = txtDestSql.Text
@@ -636,9 +634,9 @@ Public Class frmMain
             conn.Open()
             conn.Close()
         Catch ex As Exception
-            error2 = True
+            connectFailed = True
         End Try
-        If (error2) Then
+        If (connectFailed) Then
             MessageBox.Show("Could not connect to database", "Database or server not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             MessageBox.Show("Successfully connected to database", "Connection successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -646,15 +644,15 @@ Public Class frmMain
     End Sub
 
     Private Sub CheckSharedConnectionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CheckSharedConnectionToolStripMenuItem.Click
-        Dim error2 As Boolean
+        Dim connectFailed As Boolean
 
         Try
             SharedConnection.Open()
             SharedConnection.Close()
         Catch ex As Exception
-            error2 = True
+            connectFailed = True
         End Try
-        If (error2) Then
+        If (connectFailed) Then
             MessageBox.Show("Could not connect to database", "Database or server not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             MessageBox.Show("Successfully connected to database", "Connection successful", MessageBoxButtons.OK, MessageBoxIcon.Information)

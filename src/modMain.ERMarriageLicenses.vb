@@ -456,22 +456,22 @@ Partial Module modMain
             'BRIDE PROOF OF DOB MEANS
             Dim brideProofTypeFieldName As String = ""
             Dim brideProofTypeString As String = String.Empty
-            Dim brideProofTypeIntString As Integer = 0
+            Dim brideProofTypeId As Integer = 0
             ' The first flag equal to "true" wins, checked in the order birth certificate, drivers
             ' license, passport, other. ProofTypeID becomes 3, 1, 2 or 5, and stays 0 when no flag
             ' is set. For Other, the description comes from BrideOtherSpecify and stays empty if
             ' that is null.
             If Not IsDBNull(odbRdr("BrideBirtCert")) AndAlso odbRdr("BrideBirtCert") = "true" Then
                 brideProofTypeString = "Birth Certificate"
-                brideProofTypeIntString = 3
+                brideProofTypeId = 3
             ElseIf Not IsDBNull(odbRdr("BrideDriversLicense")) AndAlso odbRdr("BrideDriversLicense") = "true" Then
                 brideProofTypeString = "Drivers License"
-                brideProofTypeIntString = 1
+                brideProofTypeId = 1
             ElseIf Not IsDBNull(odbRdr("BridePassport")) AndAlso odbRdr("BridePassport") = "true" Then
                 brideProofTypeString = "Passport"
-                brideProofTypeIntString = 2
+                brideProofTypeId = 2
             ElseIf Not IsDBNull(odbRdr("BrideOther")) AndAlso odbRdr("BrideOther") = "true" Then
-                brideProofTypeIntString = 5
+                brideProofTypeId = 5
                 If Not IsDBNull(odbRdr("BrideOtherSpecify")) Then
                     brideProofTypeString = Trim(odbRdr("BrideOtherSpecify"))
                 End If
@@ -479,19 +479,19 @@ Partial Module modMain
 
             'BRIDE MARRIAGE COUNT
             Dim brideMarriageCountFieldName As String = ""
-            Dim brideMarraigeCountString2 As Integer = 0
+            Dim brideMarriageCount As Integer = 0
             If Not String.IsNullOrEmpty(brideMarriageCountFieldName) Then
                 If Not IsDBNull(odbRdr(brideMarriageCountFieldName)) Then
-                    brideMarraigeCountString2 = Val(odbRdr(brideMarriageCountFieldName) & "")
+                    brideMarriageCount = Val(odbRdr(brideMarriageCountFieldName) & "")
                 End If
             End If
             ' The stored count is the source value plus one, so 2 becomes 3. With no count column
             ' mapped, every bride gets 1.
-            brideMarraigeCountString2 += 1
+            brideMarriageCount += 1
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.Numeric
             licenseData.FieldName = Field.MarriageCount
-            licenseData.SingleValue = CStr(brideMarraigeCountString2)
+            licenseData.SingleValue = CStr(brideMarriageCount)
             dirtys.Add(licenseData)
 
             'BRIDE DATE ENDED
@@ -632,45 +632,45 @@ Partial Module modMain
             dirtys.Add(licenseData)
 
             'BRIDE PREVIOUS LAST NAME
-            Dim briderPreviousLastNameFieldName As String = "BridePreviousMarriedName "
-            Dim briderPreviousLastNameString As String = String.Empty
-            If Not String.IsNullOrEmpty(briderPreviousLastNameFieldName) Then
-                If Not IsDBNull(odbRdr(briderPreviousLastNameFieldName)) Then
-                    briderPreviousLastNameString = Trim(odbRdr(briderPreviousLastNameFieldName))
+            Dim bridePreviousLastNameFieldName As String = "BridePreviousMarriedName "
+            Dim bridePreviousLastNameString As String = String.Empty
+            If Not String.IsNullOrEmpty(bridePreviousLastNameFieldName) Then
+                If Not IsDBNull(odbRdr(bridePreviousLastNameFieldName)) Then
+                    bridePreviousLastNameString = Trim(odbRdr(bridePreviousLastNameFieldName))
                 End If
             End If
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.String
             licenseData.FieldName = Field.PreviousLastName
-            licenseData.SingleValue = briderPreviousLastNameString
+            licenseData.SingleValue = bridePreviousLastNameString
             dirtys.Add(licenseData)
 
             'BRIDE PREVIOUS FIRST
-            Dim brideFirstPreviousFieldName As String = ""
-            Dim brideFirtsPreviousString As String = String.Empty
-            If Not String.IsNullOrEmpty(brideFirstPreviousFieldName) Then
-                If Not IsDBNull(odbRdr(brideFirstPreviousFieldName)) Then
-                    brideFirtsPreviousString = Trim(odbRdr(brideFirstPreviousFieldName))
+            Dim bridePreviousFirstNameFieldName As String = ""
+            Dim bridePreviousFirstNameString As String = String.Empty
+            If Not String.IsNullOrEmpty(bridePreviousFirstNameFieldName) Then
+                If Not IsDBNull(odbRdr(bridePreviousFirstNameFieldName)) Then
+                    bridePreviousFirstNameString = Trim(odbRdr(bridePreviousFirstNameFieldName))
                 End If
             End If
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.String
             licenseData.FieldName = Field.PreviousFirstName
-            licenseData.SingleValue = brideFirtsPreviousString
+            licenseData.SingleValue = bridePreviousFirstNameString
             dirtys.Add(licenseData)
 
             'BRIDE PREVIOUS MIDDLE NAME
-            Dim briderPreviousMiddleNameFieldName As String = ""
-            Dim briderPreviousMiddleNameString As String = String.Empty
-            If Not String.IsNullOrEmpty(briderPreviousMiddleNameFieldName) Then
-                If Not IsDBNull(odbRdr(briderPreviousMiddleNameFieldName)) Then
-                    briderPreviousMiddleNameString = Trim(odbRdr(briderPreviousMiddleNameFieldName))
+            Dim bridePreviousMiddleNameFieldName As String = ""
+            Dim bridePreviousMiddleNameString As String = String.Empty
+            If Not String.IsNullOrEmpty(bridePreviousMiddleNameFieldName) Then
+                If Not IsDBNull(odbRdr(bridePreviousMiddleNameFieldName)) Then
+                    bridePreviousMiddleNameString = Trim(odbRdr(bridePreviousMiddleNameFieldName))
                 End If
             End If
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.String
             licenseData.FieldName = Field.PreviousMiddleName
-            licenseData.SingleValue = briderPreviousMiddleNameString
+            licenseData.SingleValue = bridePreviousMiddleNameString
             dirtys.Add(licenseData)
 
             'BRIDE ALIAS LAST
@@ -764,7 +764,7 @@ Partial Module modMain
                 {.LicenseID = licenseId, .Type = brideMarriageParty.PartyType, .LastName = brideMarriageParty.LastName, _
                 .FirstName = brideMarriageParty.FirstName, .MiddleName = brideMarriageParty.MiddleName, .MarrigeCount = brideMarriageParty.MarriageCount, _
                  .CourtType = brideEndDocType, _
-                .ProofTypeID = brideProofTypeIntString, _
+                .ProofTypeID = brideProofTypeId, _
                 .ResidenceCounty = brideMarriageParty.County, _
                 .BirthPlace = brideMarriageParty.BirthPlace, _
                 .DOB = brideMarriageParty.DOB, _
@@ -794,7 +794,7 @@ Partial Module modMain
                 .AltFirstName = brideMarriageParty.AltFirstName, _
                 .AltMiddleName = brideMarriageParty.AltMiddleName, _
                 .AltLastName = brideMarriageParty.AltLastName, _
-                .FelonyLocation = brideMarriageParty.FelonlyLocation, _
+                .FelonyLocation = brideMarriageParty.FelonyLocation, _
                 .HasFelonyConviction = brideMarriageParty.HasFelonyConviction}
 
             'Save the document
@@ -1107,20 +1107,20 @@ Partial Module modMain
             'GROOM PROOF OF DOB MEANS
             Dim groomProofTypeFieldName As String = ""
             Dim groomProofTypeString As String = String.Empty
-            Dim groomProofTypeIntString As Integer = 0
+            Dim groomProofTypeId As Integer = 0
             ' These are the same proof rules and ids as the bride's: 3 birth certificate, 1
             ' drivers license, 2 passport, 5 other, 0 none.
             If Not IsDBNull(odbRdr("GroomBirthCertificate")) AndAlso odbRdr("GroomBirthCertificate") = "true" Then
                 groomProofTypeString = "Birth Certificate"
-                groomProofTypeIntString = 3
+                groomProofTypeId = 3
             ElseIf Not IsDBNull(odbRdr("GroomDriversLicense")) AndAlso odbRdr("GroomDriversLicense") = "true" Then
                 groomProofTypeString = "Drivers License"
-                groomProofTypeIntString = 1
+                groomProofTypeId = 1
             ElseIf Not IsDBNull(odbRdr("GroomPassport")) AndAlso odbRdr("GroomPassport") = "true" Then
                 groomProofTypeString = "Passport"
-                groomProofTypeIntString = 2
+                groomProofTypeId = 2
             ElseIf Not IsDBNull(odbRdr("GroomOther")) AndAlso odbRdr("GroomOther") = "true" Then
-                groomProofTypeIntString = 5
+                groomProofTypeId = 5
                 If Not IsDBNull(odbRdr("GroomOtherSpecify")) Then
                     groomProofTypeString = Trim(odbRdr("GroomOtherSpecify"))
                 End If
@@ -1128,19 +1128,19 @@ Partial Module modMain
 
             'GROOM MARRIAGE COUNT
             Dim groomMarriageCountFieldName As String = ""
-            Dim groomMarraigeCountString2 As Integer = 0
+            Dim groomMarriageCount As Integer = 0
             If Not String.IsNullOrEmpty(groomMarriageCountFieldName) Then
                 If Not IsDBNull(odbRdr(groomMarriageCountFieldName)) Then
-                    groomMarraigeCountString2 = Val(odbRdr(groomMarriageCountFieldName) & "")
+                    groomMarriageCount = Val(odbRdr(groomMarriageCountFieldName) & "")
                 End If
             End If
             ' This is the same rule as for the bride: source value plus one, giving 1 while no
             ' column is mapped.
-            groomMarraigeCountString2 += 1
+            groomMarriageCount += 1
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.Numeric
             licenseData.FieldName = Field.MarriageCount
-            licenseData.SingleValue = CStr(groomMarraigeCountString2)
+            licenseData.SingleValue = CStr(groomMarriageCount)
             dirtys.Add(licenseData)
 
             'GROOM DATE ENDED
@@ -1278,31 +1278,31 @@ Partial Module modMain
             dirtys.Add(licenseData)
 
             'GROOM PREVIOUS LAST NAME
-            Dim grooomPreviousLastNameFieldName As String = ""
-            Dim grooomPreviousLastNameString As String = String.Empty
-            If Not String.IsNullOrEmpty(grooomPreviousLastNameFieldName) Then
-                If Not IsDBNull(odbRdr(grooomPreviousLastNameFieldName)) Then
-                    grooomPreviousLastNameString = Trim(odbRdr(grooomPreviousLastNameFieldName))
+            Dim groomPreviousLastNameFieldName As String = ""
+            Dim groomPreviousLastNameString As String = String.Empty
+            If Not String.IsNullOrEmpty(groomPreviousLastNameFieldName) Then
+                If Not IsDBNull(odbRdr(groomPreviousLastNameFieldName)) Then
+                    groomPreviousLastNameString = Trim(odbRdr(groomPreviousLastNameFieldName))
                 End If
             End If
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.String
             licenseData.FieldName = Field.PreviousLastName
-            licenseData.SingleValue = grooomPreviousLastNameString
+            licenseData.SingleValue = groomPreviousLastNameString
             dirtys.Add(licenseData)
 
             'GROOM PREVIOUS FIRST
-            Dim grooomPreviousFirstNameFieldName As String = ""
-            Dim grooomPreviousFirstNameString As String = String.Empty
-            If Not String.IsNullOrEmpty(grooomPreviousFirstNameFieldName) Then
-                If Not IsDBNull(odbRdr(grooomPreviousFirstNameFieldName)) Then
-                    grooomPreviousFirstNameString = Trim(odbRdr(grooomPreviousFirstNameFieldName))
+            Dim groomPreviousFirstNameFieldName As String = ""
+            Dim groomPreviousFirstNameString As String = String.Empty
+            If Not String.IsNullOrEmpty(groomPreviousFirstNameFieldName) Then
+                If Not IsDBNull(odbRdr(groomPreviousFirstNameFieldName)) Then
+                    groomPreviousFirstNameString = Trim(odbRdr(groomPreviousFirstNameFieldName))
                 End If
             End If
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.String
             licenseData.FieldName = Field.PreviousFirstName
-            licenseData.SingleValue = grooomPreviousFirstNameString
+            licenseData.SingleValue = groomPreviousFirstNameString
             dirtys.Add(licenseData)
 
             'GROOM PREVIOUS MIDDLE NAME
@@ -1349,16 +1349,16 @@ Partial Module modMain
 
             'GROOM ALIAS MIDDLE
             Dim groomAliasMiddleFieldName As String = ""
-            Dim grooomAliasMiddleNameString As String = String.Empty
+            Dim groomAliasMiddleNameString As String = String.Empty
             If Not String.IsNullOrEmpty(groomAliasMiddleFieldName) Then
                 If Not IsDBNull(odbRdr(groomAliasMiddleFieldName)) Then
-                    grooomAliasMiddleNameString = Trim(odbRdr(groomAliasMiddleFieldName))
+                    groomAliasMiddleNameString = Trim(odbRdr(groomAliasMiddleFieldName))
                 End If
             End If
             licenseData = New DirtyFieldData
             licenseData.DataType = ConvertedDataType.String
             licenseData.FieldName = Field.AltMiddleName
-            licenseData.SingleValue = grooomAliasMiddleNameString
+            licenseData.SingleValue = groomAliasMiddleNameString
             dirtys.Add(licenseData)
 
             'GROOM FELONY CONVICTION
@@ -1412,7 +1412,7 @@ Partial Module modMain
                  .MiddleName = groomMarriageParty.MiddleName,
                  .MarrigeCount = groomMarriageParty.MarriageCount,
                  .CourtType = groomEndDocType,
-                 .ProofTypeID = groomProofTypeIntString,
+                 .ProofTypeID = groomProofTypeId,
                  .ResidenceCounty = groomMarriageParty.County,
                  .BirthPlace = groomMarriageParty.BirthPlace,
                  .DOB = groomMarriageParty.DOB,
@@ -1442,7 +1442,7 @@ Partial Module modMain
                 .AltFirstName = groomMarriageParty.AltFirstName,
                 .AltMiddleName = groomMarriageParty.AltMiddleName,
                 .AltLastName = groomMarriageParty.AltLastName,
-                .FelonyLocation = groomMarriageParty.FelonlyLocation,
+                .FelonyLocation = groomMarriageParty.FelonyLocation,
                 .HasFelonyConviction = groomMarriageParty.HasFelonyConviction}
 
             'Save the document

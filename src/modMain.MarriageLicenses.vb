@@ -145,29 +145,29 @@ Partial Module modMain
             licenseFieldData.Add(fieldData)
 
             Dim CeremonyCountyKey As String = ""
-            Dim CeremonyCountywoof As String = String.Empty
+            Dim CeremonyCounty As String = String.Empty
             If Not String.IsNullOrEmpty(CeremonyCountyKey) Then
                 If Not IsDBNull(dr(CeremonyCountyKey)) Then
-                    CeremonyCountywoof = Trim(dr(CeremonyCountyKey))
+                    CeremonyCounty = Trim(dr(CeremonyCountyKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.CeremonyCounty
-            fieldData.SingleValue = CeremonyCountywoof
+            fieldData.SingleValue = CeremonyCounty
             licenseFieldData.Add(fieldData)
 
             Dim CeremonyCityKey As String = ""
-            Dim CeremonyCitywoof As String = String.Empty
+            Dim CeremonyCity As String = String.Empty
             If Not String.IsNullOrEmpty(CeremonyCityKey) Then
                 If Not IsDBNull(dr(CeremonyCityKey)) Then
-                    CeremonyCitywoof = Trim(dr(CeremonyCityKey))
+                    CeremonyCity = Trim(dr(CeremonyCityKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.CeremonyCity
-            fieldData.SingleValue = CeremonyCitywoof
+            fieldData.SingleValue = CeremonyCity
             licenseFieldData.Add(fieldData)
 
 
@@ -468,20 +468,20 @@ Partial Module modMain
             ' Val reads leading digits and returns 0 for text with none. For example "2" gives 2,
             ' "2 prior" gives 2 and "none" gives 0. Val returns a Double, and assigning it to an
             ' Integer rounds, so "2.6" becomes 3.
-            Dim bMaiageCountKey As String = "BPrevMarriageCount"
-            Dim bMaiageCount As Integer = 0
-            If Not String.IsNullOrEmpty(bMaiageCountKey) Then
-                If Not IsDBNull(dr(bMaiageCountKey)) Then
-                    bMaiageCount = Val(dr(bMaiageCountKey) & "")
+            Dim BPrevMarriageCountKey As String = "BPrevMarriageCount"
+            Dim BPrevMarriageCount As Integer = 0
+            If Not String.IsNullOrEmpty(BPrevMarriageCountKey) Then
+                If Not IsDBNull(dr(BPrevMarriageCountKey)) Then
+                    BPrevMarriageCount = Val(dr(BPrevMarriageCountKey) & "")
                 End If
             End If
             ' The stored count includes this marriage. A null or zero previous count becomes 1,
             ' and a previous count of 2 becomes 3.
-            bMaiageCount += 1
+            BPrevMarriageCount += 1
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.Numeric
             fieldData.FieldName = DocumentTextCleaner.Field.MarriageCount
-            fieldData.SingleValue = bMaiageCount
+            fieldData.SingleValue = BPrevMarriageCount
             BridefieldData.Add(fieldData)
 
             Dim bMarriageEndDateKey As String = "BPrevMarriageEndDate"
@@ -589,17 +589,17 @@ Partial Module modMain
             fieldData.SingleValue = bMaidenName
             BridefieldData.Add(fieldData)
 
-            Dim BMaiageFirstKey As String = ""
-            Dim BMaiageFirst As String = String.Empty
-            If Not String.IsNullOrEmpty(BMaiageFirstKey) Then
-                If Not IsDBNull(dr(BMaiageFirstKey)) Then
-                    BMaiageFirst = Trim(dr(BMaiageFirstKey))
+            Dim BPreviousFirstNameKey As String = ""
+            Dim BPreviousFirstName As String = String.Empty
+            If Not String.IsNullOrEmpty(BPreviousFirstNameKey) Then
+                If Not IsDBNull(dr(BPreviousFirstNameKey)) Then
+                    BPreviousFirstName = Trim(dr(BPreviousFirstNameKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.PreviousFirstName
-            fieldData.SingleValue = BMaiageFirst
+            fieldData.SingleValue = BPreviousFirstName
             BridefieldData.Add(fieldData)
 
             Dim bPrevMiddleNameKey As String = ""
@@ -743,7 +743,7 @@ Partial Module modMain
             newBride.AltFirstName = Bride.AltFirstName
             newBride.AltMiddleName = Bride.AltMiddleName
             newBride.AltLastName = Bride.AltLastName
-            newBride.FelonyLocation = Bride.FelonlyLocation
+            newBride.FelonyLocation = Bride.FelonyLocation
             newBride.HasFelonyConviction = Bride.HasFelonyConviction
             groomlist.Add(newBride)
             ' A failed bride store is caught and logged, and its parent rows are skipped.
@@ -1324,7 +1324,7 @@ Partial Module modMain
             newGroom.AltFirstName = Groom.AltFirstName
             newGroom.AltMiddleName = Groom.AltMiddleName
             newGroom.AltLastName = Groom.AltLastName
-            newGroom.FelonyLocation = Groom.FelonlyLocation
+            newGroom.FelonyLocation = Groom.FelonyLocation
             newGroom.HasFelonyConviction = Groom.HasFelonyConviction
             BrideList.Add(newGroom)
             ' A failed groom store is caught and logged, and its parent rows are skipped.

@@ -228,7 +228,7 @@ Partial Module modMain
                         instToImport.Party1 = String.Empty
                         instToImport.Party2 = String.Empty
 
-                        GlobalMethods.InsertIntsrument(instToImport)
+                        GlobalMethods.InsertInstrument(instToImport)
                     End If
                 End If
 
@@ -416,30 +416,30 @@ Partial Module modMain
             Dim lstTransactions As New List(Of ConversionStorage.Domain.Transaction)
 
             'Debit the customer account
-            Dim workTransactin As ConversionStorage.Domain.Transaction
+            Dim workTransaction As ConversionStorage.Domain.Transaction
 
             'create a transaction amount for the customer account
-            workTransactin = New ConversionStorage.Domain.Transaction
-            workTransactin.ReceiptID = newInstDoc.ReceiptID
-            workTransactin.ReceiptItemID = newReceiptItemID
-            workTransactin.DocID = newDocID
-            workTransactin.AccountID = 1
+            workTransaction = New ConversionStorage.Domain.Transaction
+            workTransaction.ReceiptID = newInstDoc.ReceiptID
+            workTransaction.ReceiptItemID = newReceiptItemID
+            workTransaction.DocID = newDocID
+            workTransaction.AccountID = 1
             ' The pair always nets to zero: fees of 25 give -25 on account 1 as Charge and +25 on
             ' account 0 as Cash.
-            workTransactin.Amount = intTotalFees * -1
-            workTransactin.PaymentType = "Charge"
-            Dim newTransactinCustomerAccount As ConversionStorage.Domain.Transaction = workTransactin
+            workTransaction.Amount = intTotalFees * -1
+            workTransaction.PaymentType = "Charge"
+            Dim newTransactinCustomerAccount As ConversionStorage.Domain.Transaction = workTransaction
             lstTransactions.Add(newTransactinCustomerAccount)
 
             'create a transaction for the cash account
-            workTransactin = New ConversionStorage.Domain.Transaction
-            workTransactin.ReceiptID = newInstDoc.ReceiptID
-            workTransactin.ReceiptItemID = newReceiptItemID
-            workTransactin.DocID = newDocID
-            workTransactin.AccountID = 0
-            workTransactin.Amount = intTotalFees
-            workTransactin.PaymentType = "Cash"
-            Dim newTransactinCashAccount As ConversionStorage.Domain.Transaction = workTransactin
+            workTransaction = New ConversionStorage.Domain.Transaction
+            workTransaction.ReceiptID = newInstDoc.ReceiptID
+            workTransaction.ReceiptItemID = newReceiptItemID
+            workTransaction.DocID = newDocID
+            workTransaction.AccountID = 0
+            workTransaction.Amount = intTotalFees
+            workTransaction.PaymentType = "Cash"
+            Dim newTransactinCashAccount As ConversionStorage.Domain.Transaction = workTransaction
             lstTransactions.Add(newTransactinCashAccount)
 
             'Write both transactions
