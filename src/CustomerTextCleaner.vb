@@ -99,7 +99,7 @@ Public Class CustomerTextCleaner
                         frmMain.WriteLogEntry(CleanCustomer.CustName + "> truncating e-mail " + CleanEmail)
                         CleanEmail = CleanEmail.Substring(0, 50)
                     End If
-                    CleanCustomer.Email = (CleanEmail)
+                    CleanCustomer.Email = CleanEmail
 
                 ' These names are matched but leave the customer unchanged, the same as an unknown
                 ' name.

@@ -127,7 +127,6 @@ Public Class DocumentTextCleaner
         Dim CleanValidationDate As String
         Dim CleanDepartment As String
         Dim CleanDocDate As String
-        Dim CleanDocNumber As String
         Dim CleanEVendorID As String
         Dim CleanFile As String
         Dim CleanLastModID As String
@@ -158,10 +157,10 @@ Public Class DocumentTextCleaner
 
                 Case Field.InstrumentName
                     CleanInstrument = dirtyField.SingleValue
-                    CleanDoc.InstrumentName = (CleanInstrument)
+                    CleanDoc.InstrumentName = CleanInstrument
 
                 Case Field.Consideration
-                    CleanConsideration = (dirtyField.SingleValue)
+                    CleanConsideration = dirtyField.SingleValue
                     CleanDoc.Consideration = CleanConsideration
 
                 Case Field.UserID
@@ -242,8 +241,6 @@ Public Class DocumentTextCleaner
                     ' docNum also feeds the log messages of every field later in the list.
                     docNum = dirtyField.SingleValue
                     CleanDoc.DocNumber = docNum
-                    CleanDocNumber = dirtyField.SingleValue
-                    CleanDoc.DocNumber = (CleanDocNumber)
 
                 Case Field.EVendorID
                     CleanEVendorID = dirtyField.SingleValue
@@ -417,11 +414,11 @@ Public Class DocumentTextCleaner
 
                 Case Field.TitleNumber
                     CleanTitleNum = dirtyField.SingleValue
-                    CleanDoc.TitleNumber = (CleanTitleNum)
+                    CleanDoc.TitleNumber = CleanTitleNum
 
                 Case Field.UCCDesc
                     CleanUCCDesc = dirtyField.SingleValue
-                    CleanDoc.UCCDesc = (CleanUCCDesc)
+                    CleanDoc.UCCDesc = CleanUCCDesc
             End Select
 
         Next

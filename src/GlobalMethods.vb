@@ -418,12 +418,7 @@ Public Module GlobalMethods
 
         cmd.Dispose()
 
-        If dbDate.HasValue Then
-            Return dbDate
-        End If
-
-        Dim dateResult As Date? = Nothing
-        Return dateResult
+        Return dbDate
     End Function
 
     Function GetFileNumber(ByVal con As SqlConnection, ByVal docID As Integer) As String
@@ -533,7 +528,6 @@ Public Module GlobalMethods
     ''' string shorter than two characters throws ArgumentOutOfRangeException.
     ''' </summary>
     Function IsSuffix(ByVal str As String) As Boolean
-        Dim rset As Boolean = False
         Dim tst As String = str.Substring(0, 2).ToUpper
         Select Case tst
             Case "JR"
@@ -649,11 +643,10 @@ Public Module GlobalMethods
     ''' digits.
     ''' </summary>
     Function FormatDateString(ByVal d As String) As String
-        Dim yr As String = d.Substring(0, 4) & ""
-        Dim m As String = d.Substring(4, 2) & ""
-        Dim dy As String = d.Substring(6, 2) & ""
-        Dim fdate = m & "/" & dy & "/" & yr
-        Return fdate
+        Dim yr As String = d.Substring(0, 4)
+        Dim m As String = d.Substring(4, 2)
+        Dim dy As String = d.Substring(6, 2)
+        Return m & "/" & dy & "/" & yr
     End Function
 
     Function HasConversionTable(ByVal con As SqlConnection, ByVal tbl As String) As Boolean
@@ -1322,24 +1315,16 @@ Public Module GlobalMethods
     ''' Stores one row through ConversionLogProvider. Exceptions from it are not caught here.
     ''' </summary>
     Public Sub WriteConversionLog(ByVal docId As Integer, ByVal docNum As String, origVal As String, newVal As String, exc As String, detail As String, cmt As String, sec As String, typ As String)
-        Dim originalValue = origVal
-        Dim newValue = newVal
-        Dim exception = exc
-        Dim detailMessage = detail
-        Dim comment = cmt
-        Dim section = sec
-        Dim type = typ
-
         Dim log As New ConversionLog With {
                .DocID = docId,
-               .ConversionSection = section,
+               .ConversionSection = sec,
                .DocNumber = docNum,
-               .Exception = exception,
-               .Comment = comment,
-               .InnerException = detailMessage,
-               .Type = type,
-               .NewValue = newValue,
-               .OriginalValue = originalValue
+               .Exception = exc,
+               .Comment = cmt,
+               .InnerException = detail,
+               .Type = typ,
+               .NewValue = newVal,
+               .OriginalValue = origVal
            }
         ConversionStorage.DataController.ConversionLogProvider.StoreConversionLog(log)
 
@@ -1382,8 +1367,7 @@ Public Module GlobalMethods
     ''' Document table that needed to be cleaned up. However, with as little data that made it's way
     ''' into Notes this may no longer be needed.</remarks>
     Public Function getDirtyField(ByVal dataType As ConvertedDataType, ByVal destFieldName As DocumentTextCleaner.Field, ByVal value As String) As DirtyFieldData
-        Dim dirtyField As New DirtyFieldData With {.DataType = dataType, .FieldName = destFieldName, .SingleValue = value}
-        Return dirtyField
+        Return New DirtyFieldData With {.DataType = dataType, .FieldName = destFieldName, .SingleValue = value}
     End Function
 
     ''' <summary>
@@ -1464,7 +1448,7 @@ Public Module GlobalMethods
         ' table name gives NULL, which becomes 0.
         Dim sSql As String = "SELECT IDENT_CURRENT('" & SqlSafe(table) & "')"
         cmd.CommandText = sSql
-        GetNewRecordID = CDbl(Val(cmd.ExecuteScalar() & String.Empty))
+        GetNewRecordID = Val(cmd.ExecuteScalar() & String.Empty)
         cmd.Dispose()
     End Function
 

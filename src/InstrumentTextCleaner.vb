@@ -11,14 +11,6 @@ Public Class InstrumentTextCleaner
         Dim CleanInstrument As String
         Dim CleanInstrumentCode As String
 
-        Dim logOriginalValue = String.Empty
-        Dim logNewValue = String.Empty
-        Dim logException = String.Empty
-        Dim logInnerException = String.Empty
-        Dim logComment = String.Empty
-        Dim logConversionSection = "Instruments"
-        Dim logType = String.Empty
-
         For Each dirtyField As DirtyFieldData In dirtyFields
             Select Case dirtyField.FieldName
                 Case DocumentTextCleaner.Field.InstrumentName

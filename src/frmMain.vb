@@ -171,12 +171,10 @@ Public Class frmMain
     ''' </summary>
     Public Sub Convert()
         ' use the user-defined options to start conversion process
-        Dim srcConnString As String
         Dim destConnString As String
         Dim destServer As String
         Dim destDb As String
         Dim logFolder As String
-        Dim dataFolder As String
         Dim textFileLocation As String
         Dim conn As System.Data.Odbc.OdbcConnection
         Dim sqlConn As SqlClient.SqlConnection
@@ -186,8 +184,6 @@ Public Class frmMain
         Dim keyTableIns As String
 
 
-        srcConnString = txtSrcServer.Text
-        dataFolder = txtDataFile.Text
         destServer = txtDestSql.Text
         destDb = txtDestDatabase.Text
         logFolder = txtLog.Text
@@ -195,7 +191,6 @@ Public Class frmMain
 
         ' first make sure there is an odbc connection to the text file folder              
         conn = New System.Data.Odbc.OdbcConnection
-        textFileLocation = txtSrcFiles.Text
         ' I don't know if 32 or 64 bit drivers are installed. If you configure a new DSN via control panel
         ' and select format text files, you'll get a weird DSN name with a random string of characters in it.
         ' the dialog box is where you enter the path to the text files.
@@ -220,7 +215,6 @@ Public Class frmMain
         ' have the table yet.
         If Not HasConversionTable(sqlConn, "ConversionLog") Then
             ' add this table
-            convTableIns = String.Empty
             cmdConvLog = New SqlClient.SqlCommand
             cmdConvLog.Connection = sqlConn
             convTableIns = "CREATE TABLE ConversionLog ([LogId] int IDENTITY(1,1) NOT NULL, [DocNumber] varchar(50), [ConversionSection] varchar(50), " & _
@@ -241,7 +235,6 @@ Public Class frmMain
             cmdConvLog.Dispose()
         End If
         If Not HasConversionTable(sqlConn, "ConversionKey") Then
-            keyTableIns = String.Empty
             cmdConvKey = New SqlClient.SqlCommand
             cmdConvKey.Connection = sqlConn
             keyTableIns = "CREATE TABLE ConversionKey ([DocID] int, [DocumentID] varchar(50), [Department] varchar(50), [AttachmentID] varchar(50))"
@@ -381,14 +374,12 @@ Public Class frmMain
         Dim sqlServerName As String
         Dim sqlDbName As String
         Dim sqlConn As SqlClient.SqlConnection
-        Dim sqlComm As SqlClient.SqlCommand
         Dim logFolder As String
 
         sqlConn = New SqlClient.SqlConnection
 
         sqlServerName = txtDestSql.Text
         sqlDbName = txtDestDatabase.Text
-        sqlComm = New SqlClient.SqlCommand
         logFolder = txtLog.Text
         ' build the connection string
         sqlConn.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", sqlDbName), "[server]", sqlServerName)
@@ -412,14 +403,12 @@ Public Class frmMain
         Dim sqlServerName As String
         Dim sqlDbName As String
         Dim sqlConn As SqlClient.SqlConnection
-        Dim sqlComm As SqlClient.SqlCommand
         Dim logFolder As String
 
         sqlConn = New SqlClient.SqlConnection
 
         sqlServerName = txtDestSql.Text
         sqlDbName = txtDestDatabase.Text
-        sqlComm = New SqlClient.SqlCommand
         logFolder = txtLog.Text
         ' build the connection string
         sqlConn.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", sqlDbName), "[server]", sqlServerName)
@@ -441,14 +430,12 @@ Public Class frmMain
         Dim sqlServerName As String
         Dim sqlDbName As String
         Dim sqlConn As SqlClient.SqlConnection
-        Dim sqlComm As SqlClient.SqlCommand
         Dim logFolder As String
 
         sqlConn = New SqlClient.SqlConnection
 
         sqlServerName = txtDestSql.Text
         sqlDbName = txtDestDatabase.Text
-        sqlComm = New SqlClient.SqlCommand
         logFolder = txtLog.Text
         ' build the connection string
         sqlConn.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", sqlDbName), "[server]", sqlServerName)
@@ -470,14 +457,12 @@ Public Class frmMain
         Dim sqlServerName As String
         Dim sqlDbName As String
         Dim sqlConn As SqlClient.SqlConnection
-        Dim sqlComm As SqlClient.SqlCommand
         Dim logFolder As String
 
         sqlConn = New SqlClient.SqlConnection
 
         sqlServerName = txtDestSql.Text
         sqlDbName = txtDestDatabase.Text
-        sqlComm = New SqlClient.SqlCommand
         logFolder = txtLog.Text
         ' build the connection string
         sqlConn.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", sqlDbName), "[server]", sqlServerName)

@@ -805,13 +805,7 @@ Partial Module modMain
             Try
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(dbMarriagePartyList)
             Catch ex As Exception
-                Dim errorSource As String = String.Empty
-                Dim errorLine As String = String.Empty
-                Dim errorProcedure As String = String.Empty
-                Dim errorModule As String = String.Empty
                 Dim errorGenerated As String = "Exception occurred writing bride record"
-                Dim dataFileLabel As String = "Marriage Licenses"
-                Dim dataFieldName As String = String.Empty
                 ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 brideStored = False
             End Try
@@ -889,13 +883,7 @@ Partial Module modMain
                 Try
                     sqlCmd.ExecuteNonQuery()
                 Catch ex As Exception
-                    Dim errorSource As String = String.Empty
-                    Dim errorLine As String = String.Empty
-                    Dim errorProcedure As String = String.Empty
-                    Dim errorModule As String = String.Empty
                     Dim errorGenerated As String = "Exception occurred writing bride father record"
-                    Dim dataFileLabel As String = "Marriage Licenses"
-                    Dim dataFieldName As String = String.Empty
                     ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
@@ -951,13 +939,7 @@ Partial Module modMain
                 Try
                     sqlCmd.ExecuteNonQuery()
                 Catch ex As Exception
-                    Dim errorSource As String = String.Empty
-                    Dim errorLine As String = String.Empty
-                    Dim errorProcedure As String = String.Empty
-                    Dim errorModule As String = String.Empty
                     Dim errorGenerated As String = "Exception occurred writing bride mother record"
-                    Dim dataFileLabel As String = "Marriage Licenses"
-                    Dim dataFieldName As String = String.Empty
                     ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
@@ -1453,13 +1435,7 @@ Partial Module modMain
             Try
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(dbGroomMarriagePartyList)
             Catch ex As Exception
-                Dim errorSource As String = String.Empty
-                Dim errorLine As String = String.Empty
-                Dim errorProcedure As String = String.Empty
-                Dim errorModule As String = String.Empty
                 Dim errorGenerated As String = "Exception occurred writing groom record"
-                Dim dataFileLabel As String = "Marriage Licenses"
-                Dim dataFieldName As String = String.Empty
                 ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 groomStored = False
             End Try
@@ -1526,13 +1502,7 @@ Partial Module modMain
                 Try
                     sqlCmd.ExecuteNonQuery()
                 Catch ex As Exception
-                    Dim errorSource As String = String.Empty
-                    Dim errorLine As String = String.Empty
-                    Dim errorProcedure As String = String.Empty
-                    Dim errorModule As String = String.Empty
                     Dim errorGenerated As String = "Exception occurred writing groom father record"
-                    Dim dataFileLabel As String = "Marriage Licenses"
-                    Dim dataFieldName As String = String.Empty
                     ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()
@@ -1590,13 +1560,7 @@ Partial Module modMain
                 Try
                     sqlCmd.ExecuteNonQuery()
                 Catch ex As Exception
-                    Dim errorSource As String = String.Empty
-                    Dim errorLine As String = String.Empty
-                    Dim errorProcedure As String = String.Empty
-                    Dim errorModule As String = String.Empty
                     Dim errorGenerated As String = "Exception occurred writing groom mother record"
-                    Dim dataFileLabel As String = "Marriage Licenses"
-                    Dim dataFieldName As String = String.Empty
                     ConversionLogWriter.LogError(0, cleanedLicense.LicenseNumber, ConversionSections.Marriage, errorGenerated, ex, "Exception")
                 End Try
                 sqlCmd.Parameters.Clear()

@@ -274,11 +274,8 @@ Partial Module modMain
                 ConversionStorage.DataController.MarriageLicense.StoreLicenses(licenselist)
             Catch ex As Exception
                 Dim comment As String = "Exception occurred writing marriage license record"
-                Dim source As String = String.Empty
                 Dim inner As String = String.Empty
                 Dim section = "Marriage Licenses"
-                Dim note = String.Empty
-                Dim timeStarted As String = String.Empty
                 ' The entry identifies the failure by the cleaned license number and the section
                 ' name. DocID is fixed at 0, and InnerException stays empty.
                 Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
@@ -752,11 +749,8 @@ Partial Module modMain
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(groomlist)
             Catch ex As Exception
                 Dim comment As String = "Exception occurred writing bride record"
-                Dim source As String = String.Empty
                 Dim inner As String = String.Empty
                 Dim section = "Marriage Licenses"
-                Dim note = String.Empty
-                Dim timeStarted As String = String.Empty
                 Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
                     .DocID = 0,
                     .ConversionSection = section,
@@ -832,11 +826,8 @@ Partial Module modMain
                     cmdInsert.ExecuteNonQuery()
                 Catch ex As Exception
                     Dim comment As String = "Exception occurred writing bride father record"
-                    Dim source As String = String.Empty
                     Dim inner As String = String.Empty
                     Dim section = "Marriage Licenses"
-                    Dim note = String.Empty
-                    Dim timeStarted As String = String.Empty
                     Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
                         .DocID = 0,
                         .ConversionSection = section,
@@ -888,11 +879,8 @@ Partial Module modMain
                     cmdInsert.ExecuteNonQuery()
                 Catch ex As Exception
                     Dim comment As String = "Exception occurred writing bride mother record"
-                    Dim source As String = String.Empty
                     Dim inner As String = String.Empty
                     Dim section = "Marriage Licenses"
-                    Dim note = String.Empty
-                    Dim timeStarted As String = String.Empty
                     Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
                         .DocID = 0,
                         .ConversionSection = section,
@@ -1333,11 +1321,8 @@ Partial Module modMain
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParties(BrideList)
             Catch ex As Exception
                 Dim comment As String = "Exception occurred writing groom record"
-                Dim source As String = String.Empty
                 Dim inner As String = String.Empty
                 Dim section = "Marriage Licenses"
-                Dim note = String.Empty
-                Dim timeStarted As String = String.Empty
                 Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
                     .DocID = 0,
                     .ConversionSection = section,
@@ -1402,11 +1387,8 @@ Partial Module modMain
                     cmdInsert.ExecuteNonQuery()
                 Catch ex As Exception
                     Dim comment As String = "Exception occurred writing groom father record"
-                    Dim source As String = String.Empty
                     Dim inner As String = String.Empty
                     Dim section = "Marriage Licenses"
-                    Dim note = String.Empty
-                    Dim timeStarted As String = String.Empty
                     Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
                         .DocID = 0,
                         .ConversionSection = section,
@@ -1461,11 +1443,8 @@ Partial Module modMain
                     cmdInsert.ExecuteNonQuery()
                 Catch ex As Exception
                     Dim comment As String = "Exception occurred writing groom mother record"
-                    Dim source As String = String.Empty
                     Dim inner As String = String.Empty
                     Dim section = "Marriage Licenses"
-                    Dim note = String.Empty
-                    Dim timeStarted As String = String.Empty
                     Dim logEntry As New ConversionStorage.Domain.ConversionLog With {
                         .DocID = 0,
                         .ConversionSection = section,

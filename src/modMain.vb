@@ -338,7 +338,6 @@ Partial Module modMain
 
         'write to the Transaction Log table
         Dim lstEventLogs As New List(Of ConversionStorage.Domain.EventLog)
-        Dim newEventLog As EventLog
         Dim eventCreatedLog, eventModifiedLog, eventConvertedLog As EventLog
 
         'Write transaction log- update
@@ -351,8 +350,7 @@ Partial Module modMain
         eventConvertedLog.UserID = 1
         eventConvertedLog.ItemID = newDocID
         eventConvertedLog.WorkStation = GetMachineName()
-        newEventLog = eventConvertedLog
-        lstEventLogs.Add(newEventLog)
+        lstEventLogs.Add(eventConvertedLog)
 
         'Write log created
         eventCreatedLog = New EventLog
@@ -364,8 +362,7 @@ Partial Module modMain
         eventCreatedLog.ItemID = newDocID
         eventCreatedLog.UserID = 1
         eventCreatedLog.WorkStation = GetMachineName()
-        newEventLog = eventCreatedLog
-        lstEventLogs.Add(newEventLog)
+        lstEventLogs.Add(eventCreatedLog)
 
         ' The Modified entry is added only when the inserted document has a LastModID above 0. It
         ' takes the creation date as its time.
@@ -379,8 +376,7 @@ Partial Module modMain
             eventModifiedLog.ItemID = newDocID
             eventModifiedLog.UserID = 1
             eventModifiedLog.WorkStation = String.Empty
-            newEventLog = eventModifiedLog
-            lstEventLogs.Add(newEventLog)
+            lstEventLogs.Add(eventModifiedLog)
         End If
 
         'Add the event logs to the db
@@ -428,8 +424,7 @@ Partial Module modMain
             ' account 0 as Cash.
             workTransaction.Amount = intTotalFees * -1
             workTransaction.PaymentType = "Charge"
-            Dim newTransactinCustomerAccount As ConversionStorage.Domain.Transaction = workTransaction
-            lstTransactions.Add(newTransactinCustomerAccount)
+            lstTransactions.Add(workTransaction)
 
             'create a transaction for the cash account
             workTransaction = New ConversionStorage.Domain.Transaction
@@ -439,8 +434,7 @@ Partial Module modMain
             workTransaction.AccountID = 0
             workTransaction.Amount = intTotalFees
             workTransaction.PaymentType = "Cash"
-            Dim newTransactinCashAccount As ConversionStorage.Domain.Transaction = workTransaction
-            lstTransactions.Add(newTransactinCashAccount)
+            lstTransactions.Add(workTransaction)
 
             'Write both transactions
             GlobalMethods.InsertTransactionsItems(lstTransactions, newDocID, newInstDoc.DocNum)
