@@ -228,7 +228,7 @@ Public Class DocumentTextCleaner
                     ' A Nothing value leaves DocDate untouched and writes no log; text that fails
                     ' the check is logged and cleared.
                     If Not dirtyField.SingleValue Is Nothing Then
-                        CleanDocDate = dirtyField.SingleValue.ToString()
+                        CleanDocDate = dirtyField.SingleValue
                         If IsDate(CleanDocDate) AndAlso Year(CleanDocDate) > 1800 Then
                             CleanDoc.DocDate = dirtyField.SingleValue
                         Else

@@ -1145,9 +1145,9 @@ Public Module GlobalMethods
                 WriteReportEntry("Year     Total Records")
                 For Each odr In odt.Rows
                     Dim sYear As String = odr("Year") & String.Empty
-                    ' Val followed by CDbl gives plain digits without grouping separators before
-                    ' padding.
-                    sTemp = CDbl(Val(odr("DocCount") & "")).ToString
+                    ' Val gives a Double, which prints as plain digits without grouping separators
+                    ' before padding.
+                    sTemp = Val(odr("DocCount") & "").ToString
                     sTemp = sTemp.PadLeft(12, " ")
                     WriteReportEntry(sYear & sTemp)
                 Next
@@ -1168,7 +1168,7 @@ Public Module GlobalMethods
                 WriteReportEntry("Year     Total Images")
                 For Each odr In odt.Rows
                     Dim sYear As String = odr("Year") & String.Empty
-                    sTemp = CDbl(Val(odr("ImageCount") & "")).ToString
+                    sTemp = Val(odr("ImageCount") & "").ToString
                     sTemp = sTemp.PadLeft(12, " ")
                     WriteReportEntry(sYear & sTemp)
                 Next
@@ -1187,7 +1187,7 @@ Public Module GlobalMethods
                 WriteReportEntry("Year     Docs with images")
                 For Each odr In odt.Rows
                     Dim sYear As String = odr("Year") & String.Empty
-                    sTemp = CDbl(Val(odr("DocsWithImages") & "")).ToString
+                    sTemp = Val(odr("DocsWithImages") & "").ToString
                     sTemp = sTemp.PadLeft(12, " ")
                     WriteReportEntry(sYear & sTemp)
                 Next
@@ -1206,7 +1206,7 @@ Public Module GlobalMethods
                 WriteReportEntry("Year     Docs without images")
                 For Each odr In odt.Rows
                     Dim sYear As String = odr("Year") & String.Empty
-                    sTemp = CDbl(Val(odr("DocsWithoutImages") & "")).ToString
+                    sTemp = Val(odr("DocsWithoutImages") & "").ToString
                     sTemp = sTemp.PadLeft(12, " ")
                     WriteReportEntry(sYear & sTemp)
                 Next
@@ -1223,7 +1223,7 @@ Public Module GlobalMethods
                 WriteReportEntry("Record counts by department:")
                 WriteReportEntry("Records       Department")
                 For Each odr In odt.Rows
-                    sTemp = CDbl(Val(odr("DocCount") & "")).ToString
+                    sTemp = Val(odr("DocCount") & "").ToString
                     Dim sDept As String = odr("DeptName")
                     sTemp = sTemp.PadLeft(8, " ")
                     WriteReportEntry(sTemp & "       " & sDept)
@@ -1241,7 +1241,7 @@ Public Module GlobalMethods
                 WriteReportEntry("Image counts by department:")
                 WriteReportEntry("Images        Department")
                 For Each odr In odt.Rows
-                    sTemp = CDbl(Val(odr("ImageCount") & "")).ToString
+                    sTemp = Val(odr("ImageCount") & "").ToString
                     Dim sDept As String = odr("DeptName")
                     sTemp = sTemp.PadLeft(8, " ")
                     WriteReportEntry(sTemp & "       " & sDept)
@@ -1269,7 +1269,7 @@ Public Module GlobalMethods
                     Dim sDocNumber = CStr(odr("DocNumber"))
                     Dim sDeptName = CStr(odr("DeptName"))
                     ' Width 3 holds counts up to 999. Larger counts widen the line.
-                    Dim sDupes = (CDbl(Val(odr("dupes") & ""))).ToString
+                    Dim sDupes = Val(odr("dupes") & "").ToString
 
                     sDocNumber = sDocNumber.PadRight(20, " ")
                     sDeptName = sDeptName.PadRight(20, " ")

@@ -21,7 +21,7 @@ Public Class MarriageLicenseTextCleaner
 
                 Case "ApplicationDate"
                     If (Not dirtyField.SingleValue Is Nothing) Then
-                        Dim sApplicationDate As String = dirtyField.SingleValue.ToString()
+                        Dim sApplicationDate As String = dirtyField.SingleValue
                         ' A date is kept only if it parses and its year is after 1800, so
                         ' "3/5/1799" is set to Nothing. When SingleValue is Nothing, any earlier
                         ' value is left unchanged.
@@ -34,7 +34,7 @@ Public Class MarriageLicenseTextCleaner
 
                 Case "MarriageDate"
                     If (Not dirtyField.SingleValue Is Nothing) Then
-                        Dim sMarriageDate As String = dirtyField.SingleValue.ToString()
+                        Dim sMarriageDate As String = dirtyField.SingleValue
                         If (IsDate(sMarriageDate)) AndAlso (Year(CDate(sMarriageDate)) > 1800) Then
                             oCleanedUpMarriageLicense.MarriageDate = CDate(sMarriageDate)
                         Else
@@ -45,7 +45,7 @@ Public Class MarriageLicenseTextCleaner
                 ' The "IssuedBy" field fills IssueDate. The "IssueDate" case below sets nothing.
                 Case "IssuedBy"
                     If (Not dirtyField.SingleValue Is Nothing) Then
-                        Dim sIssueDate As String = dirtyField.SingleValue.ToString()
+                        Dim sIssueDate As String = dirtyField.SingleValue
                         If (IsDate(sIssueDate)) AndAlso (Year(CDate(sIssueDate)) > 1800) Then
                             oCleanedUpMarriageLicense.IssueDate = CDate(sIssueDate)
                         Else
@@ -136,7 +136,7 @@ Public Class MarriageLicenseTextCleaner
 
                 Case "RecordedDate"
                     If (Not dirtyField.SingleValue Is Nothing) Then
-                        Dim sRecordedDate As String = dirtyField.SingleValue.ToString()
+                        Dim sRecordedDate As String = dirtyField.SingleValue
                         If (IsDate(sRecordedDate)) AndAlso (Year(CDate(sRecordedDate)) > 1800) Then
                             oCleanedUpMarriageLicense.RecordedDate = CDate(sRecordedDate)
                         Else

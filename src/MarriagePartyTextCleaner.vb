@@ -69,7 +69,7 @@ Public Class MarriagePartyTextCleaner
                        ' year of 1800 or earlier, resets DOB to Nothing. IsDate parses with the
                        ' current culture.
                        If field.SingleValue IsNot Nothing Then
-                           strData = field.SingleValue.ToString()
+                           strData = field.SingleValue
                            If IsDate(strData) AndAlso Year(CDate(strData)) > 1800 Then
                                cleanParty.DOB = CDate(strData)
                            Else
@@ -80,7 +80,7 @@ Public Class MarriagePartyTextCleaner
                        ' Same rule as DOB: Nothing is skipped, and unparsable or pre-1801 dates
                        ' reset DateEnded to Nothing.
                        If field.SingleValue IsNot Nothing Then
-                           strData = field.SingleValue.ToString()
+                           strData = field.SingleValue
                            If IsDate(strData) AndAlso Year(CDate(strData)) > 1800 Then
                                cleanParty.DateEnded = CDate(strData)
                            Else
