@@ -758,7 +758,7 @@ Partial Module modMain
             Dim dbMarriagePartyList As New System.Collections.Generic.List(Of ConversionStorage.Domain.MarriageParty)
             Dim brideMarriageParty As CleanedUpMarriageParty = MarriagePartyTextCleaner.clean(dirtys)
 
-            Dim bridePRaceId As Integer = 0
+            Dim brideRaceId As Integer = 0
 
             Dim dbMarriageParty As ConversionStorage.Domain.MarriageParty = New ConversionStorage.Domain.MarriageParty With _
                 {.LicenseID = licenseId, .Type = brideMarriageParty.PartyType, .LastName = brideMarriageParty.LastName, _
@@ -769,7 +769,7 @@ Partial Module modMain
                 .BirthPlace = brideMarriageParty.BirthPlace, _
                 .DOB = brideMarriageParty.DOB, _
                 .POB = If(brideMarriageParty.POB Is Nothing, 0, GetStateID(conDest, brideMarriageParty.POB)), _
-                .RaceID = bridePRaceId, _
+                .RaceID = brideRaceId, _
                 .DateEnded = brideMarriageParty.DateEnded, _
                 .EndReasonID = brideEndedByReason, _
                 .MaidenName = brideMarriageParty.PrevLastName, _

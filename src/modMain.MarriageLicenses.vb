@@ -173,56 +173,56 @@ Partial Module modMain
 
             ' The license's residence comes from the A columns. These are the same columns that
             ' fill the groom's street, city, state and zip further down.
-            Dim VResidenceKey As String = "AResidence"
-            Dim VResidence As String = String.Empty
-            If Not String.IsNullOrEmpty(VResidenceKey) Then
-                If Not IsDBNull(dr(VResidenceKey)) Then
-                    VResidence = Trim(dr(VResidenceKey))
+            Dim LicenseResidenceKey As String = "AResidence"
+            Dim LicenseResidence As String = String.Empty
+            If Not String.IsNullOrEmpty(LicenseResidenceKey) Then
+                If Not IsDBNull(dr(LicenseResidenceKey)) Then
+                    LicenseResidence = Trim(dr(LicenseResidenceKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.ResidenceStreet
-            fieldData.SingleValue = VResidence
+            fieldData.SingleValue = LicenseResidence
             licenseFieldData.Add(fieldData)
 
-            Dim VResidenceCityKey As String = "AResidenceCity"
-            Dim VResidenceCity As String = String.Empty
-            If Not String.IsNullOrEmpty(VResidenceCityKey) Then
-                If Not IsDBNull(dr(VResidenceCityKey)) Then
-                    VResidenceCity = Trim(dr(VResidenceCityKey))
+            Dim LicenseResidenceCityKey As String = "AResidenceCity"
+            Dim LicenseResidenceCity As String = String.Empty
+            If Not String.IsNullOrEmpty(LicenseResidenceCityKey) Then
+                If Not IsDBNull(dr(LicenseResidenceCityKey)) Then
+                    LicenseResidenceCity = Trim(dr(LicenseResidenceCityKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.ResidenceCity
-            fieldData.SingleValue = VResidenceCity
+            fieldData.SingleValue = LicenseResidenceCity
             licenseFieldData.Add(fieldData)
 
-            Dim VResidenceStateKey As String = "AResidenceState"
-            Dim VResidenceState As String = String.Empty
-            If Not String.IsNullOrEmpty(VResidenceStateKey) Then
-                If Not IsDBNull(dr(VResidenceStateKey)) Then
-                    VResidenceState = Trim(dr(VResidenceStateKey))
+            Dim LicenseResidenceStateKey As String = "AResidenceState"
+            Dim LicenseResidenceState As String = String.Empty
+            If Not String.IsNullOrEmpty(LicenseResidenceStateKey) Then
+                If Not IsDBNull(dr(LicenseResidenceStateKey)) Then
+                    LicenseResidenceState = Trim(dr(LicenseResidenceStateKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.ResidenceState
-            fieldData.SingleValue = VResidenceState
+            fieldData.SingleValue = LicenseResidenceState
             licenseFieldData.Add(fieldData)
 
-            Dim VResidenceZipKey As String = "AResidenceZip"
-            Dim VResidenceZip As String = String.Empty
-            If Not String.IsNullOrEmpty(VResidenceZipKey) Then
-                If Not IsDBNull(dr(VResidenceZipKey)) Then
-                    VResidenceZip = Trim(dr(VResidenceZipKey))
+            Dim LicenseResidenceZipKey As String = "AResidenceZip"
+            Dim LicenseResidenceZip As String = String.Empty
+            If Not String.IsNullOrEmpty(LicenseResidenceZipKey) Then
+                If Not IsDBNull(dr(LicenseResidenceZipKey)) Then
+                    LicenseResidenceZip = Trim(dr(LicenseResidenceZipKey))
                 End If
             End If
             fieldData = New DirtyFieldData
             fieldData.DataType = ConvertedDataType.String
             fieldData.FieldName = DocumentTextCleaner.Field.ResidenceZip
-            fieldData.SingleValue = VResidenceZip
+            fieldData.SingleValue = LicenseResidenceZip
 
             licenseFieldData.Add(fieldData)
 
@@ -687,7 +687,7 @@ Partial Module modMain
 
             ' This list holds the single bride record built below and is passed to the store as a
             ' one-item batch.
-            Dim groomlist As New List(Of ConversionStorage.Domain.MarriageParty)
+            Dim BrideList As New List(Of ConversionStorage.Domain.MarriageParty)
             Dim Bride As CleanedUpMarriageParty = MarriagePartyTextCleaner.Clean(BridefieldData)
 
             ' The race and end-reason ids are stored as 0. The race and end-reason text only goes
@@ -742,11 +742,11 @@ Partial Module modMain
             newBride.AltLastName = Bride.AltLastName
             newBride.FelonyLocation = Bride.FelonyLocation
             newBride.HasFelonyConviction = Bride.HasFelonyConviction
-            groomlist.Add(newBride)
+            BrideList.Add(newBride)
             ' A failed bride store is caught and logged, and its parent rows are skipped.
             Dim brideStored As Boolean = True
             Try
-                ConversionStorage.DataController.MarriageParty.StoreMarriageParties(groomlist)
+                ConversionStorage.DataController.MarriageParty.StoreMarriageParties(BrideList)
             Catch ex As Exception
                 Dim comment As String = "Exception occurred writing bride record"
                 Dim inner As String = String.Empty
@@ -1266,7 +1266,7 @@ Partial Module modMain
 
             ' This list holds the single groom record built below and is passed to the store as a
             ' one-item batch.
-            Dim BrideList As New List(Of ConversionStorage.Domain.MarriageParty)
+            Dim GroomList As New List(Of ConversionStorage.Domain.MarriageParty)
 
             Dim Groom As CleanedUpMarriageParty = MarriagePartyTextCleaner.Clean(GroomfieldData)
             Dim aDeathReasonId As Integer = 0
@@ -1314,11 +1314,11 @@ Partial Module modMain
             newGroom.AltLastName = Groom.AltLastName
             newGroom.FelonyLocation = Groom.FelonyLocation
             newGroom.HasFelonyConviction = Groom.HasFelonyConviction
-            BrideList.Add(newGroom)
+            GroomList.Add(newGroom)
             ' A failed groom store is caught and logged, and its parent rows are skipped.
             Dim groomStored As Boolean = True
             Try
-                ConversionStorage.DataController.MarriageParty.StoreMarriageParties(BrideList)
+                ConversionStorage.DataController.MarriageParty.StoreMarriageParties(GroomList)
             Catch ex As Exception
                 Dim comment As String = "Exception occurred writing groom record"
                 Dim inner As String = String.Empty

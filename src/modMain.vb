@@ -816,10 +816,10 @@ Partial Module modMain
         validator.setPartyType(PartyTextValidator.Type.Grantor)
         ' Each document gets one grantor, with sort order 1.
         validator.setSortOrder(1)
-        Dim sellers As ConversionStorage.Domain.Party = validator.Validate
+        Dim grantor As ConversionStorage.Domain.Party = validator.Validate
 
 
-        GlobalMethods.InsertParty(docNum, conDest, sellers)
+        GlobalMethods.InsertParty(docNum, conDest, grantor)
 
 
         ' Read right after InsertParty so the address that follows is attached to this grantor.
