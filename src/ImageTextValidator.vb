@@ -29,7 +29,7 @@ Public Class ImageTextValidator
         sRelativePath = RelativePath
     End Sub
 
-    Public Sub setAndMoveImage(ByVal DocID As Integer, ByVal DocNum As String, ByVal PageNumber As Integer, ByVal RootPath As String, ByVal DepartmentName As String, ByVal RecordingDate As DateTime, ByVal scrFileNamePath As String)
+    Public Sub setAndMoveImage(ByVal DocID As Integer, ByVal DocNum As String, ByVal PageNumber As Integer, ByVal RootPath As String, ByVal DepartmentName As String, ByVal RecordingDate As DateTime, ByVal srcFileNamePath As String)
         Dim FileName As String
         Dim FullPath As String
 
@@ -54,7 +54,7 @@ Public Class ImageTextValidator
         Me.setPageNumber(PageNumber)
 
         'If the directory doesn't exist, create it.
-        If IO.File.Exists(scrFileNamePath) Then
+        If IO.File.Exists(srcFileNamePath) Then
             If Not IO.Directory.Exists(FullPath) Then
                 IO.Directory.CreateDirectory(FullPath)
             End If
@@ -64,12 +64,12 @@ Public Class ImageTextValidator
             If frmMain.radCopy.Checked Then
                 If IO.File.Exists(FullPath & "\" & FileName) Then
                     Try
-                        IO.File.Copy(scrFileNamePath, FullPath & "\" & FileName, True)
+                        IO.File.Copy(srcFileNamePath, FullPath & "\" & FileName, True)
                     Catch ex As Exception
                         frmMain.WriteLogEntry("Could not overwrite file " + FileName + ": " + ex.Message)
                     End Try
                 Else
-                    IO.File.Copy(scrFileNamePath, FullPath & "\" & FileName, True)
+                    IO.File.Copy(srcFileNamePath, FullPath & "\" & FileName, True)
                 End If
             ElseIf frmMain.radCopySkip.Checked Then
                 'Copy the image file
@@ -77,7 +77,7 @@ Public Class ImageTextValidator
                 Try
                     ' Without the overwrite flag, Copy throws when the target exists. Any
                     ' exception here is logged with this message.
-                    IO.File.Copy(scrFileNamePath, FullPath & "\" & FileName)
+                    IO.File.Copy(srcFileNamePath, FullPath & "\" & FileName)
                 Catch ex As Exception
                     frmMain.WriteLogEntry(FileName + " image file already exists")
                 End Try
@@ -85,7 +85,7 @@ Public Class ImageTextValidator
                 'Move the image file
                 Try
                     ' If Move throws, the source file stays where it was.
-                    IO.File.Move(scrFileNamePath, FullPath & "\" & FileName)
+                    IO.File.Move(srcFileNamePath, FullPath & "\" & FileName)
                 Catch ex As Exception
                     frmMain.WriteLogEntry(FileName + " image file could not be moved: " + ex.Message)
                 End Try
@@ -94,7 +94,7 @@ Public Class ImageTextValidator
         Else
             ' A missing source is only logged. The file name and relative path are already set, so
             ' Validate still returns a record for it.
-            frmMain.WriteLogEntry(DocNum + " > File not found: " + scrFileNamePath)
+            frmMain.WriteLogEntry(DocNum + " > File not found: " + srcFileNamePath)
         End If
 
     End Sub
